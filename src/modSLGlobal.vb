@@ -127,6 +127,13 @@ Module modSLGlobal
 #End Region
 
     ''' <summary>
+    ''' Log levels passed to WriteToLogFile.
+    ''' </summary>
+    Public Enum enumLogItem
+        inteError = 2
+    End Enum
+
+    ''' <summary>
     ''' One connection and one command are shared by every caller through cnn() and cmd(). Nothing
     ''' in this module closes or disposes them.
     ''' </summary>
