@@ -286,6 +286,7 @@ Public Class clsMelriVexSnapshot
                 mstrError = ""
                 strSQL = " select distinct M.objid as MnfrOID, M.code as MnfrCd, M.name as Mnfr "
                 strSQL &= " , (select count(B.objid) from seltavo.brand B join seltavo.object O2 on (O2.clsid = 57 and O2.objid = B.objid and O2.ObjDeleted=0) where B.ManufacturerOID = M.objid) as Brands "
+                strSQL &= " , (select count(I.objid) from seltavo.item I join seltavo.object O3 on (O3.clsid = 2 and O3.objid = I.objid and O3.ObjDeleted=0) where I.MnfrOID = M.objid) as Items "
                 strSQL &= " from seltavo.Manufacturer M "
                 strSQL &= " join seltavo.object O on (O.clsid = 5 and O.objid = M.objid and O.ObjDeleted=0) "
                 ' A category ID of 0 or less lists every non-deleted manufacturer. A positive ID

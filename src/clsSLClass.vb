@@ -631,7 +631,7 @@ cleanup:
                 Dim intx As Integer = 1
                 pstrSQL = " select I.Name, I.num, I.objid, I.SlotLocation "
                 pstrSQL += " from seltavo.Item I "
-                pstrSQL += " join seltavo.object O on (O.clsid =4 and O.objid =I.objid) "
+                pstrSQL += " join seltavo.object O on (O.clsid =2 and O.objid =I.objid) "
                 ' Items whose object row is flagged deleted are excluded.
                 pstrSQL = pstrSQL & " where O.objdeleted = 0 and I.classOID = @ClassOID"
                 pstrSQL += " order by I.Name "
