@@ -156,6 +156,9 @@ Partial Public Class frmSLmain
     Private Function LoadInvSnapshotTab() As Boolean
         Try
             '-- Populate dropdowns
+            cboSnap.Items.Clear()
+            cboBatchType.Items.Clear()
+            cboNegQty.Items.Clear()
             cboSnap.Items.Add("Create Inv Snapshot for Negative Inventory") '0
             cboSnap.Items.Add("Create Inv Snapshot by Location, Category, Class, Item") '1
             clbSnap.CheckOnClick = True
