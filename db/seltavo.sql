@@ -8,7 +8,7 @@ CREATE TABLE seltavo.Category (ObjID int PRIMARY KEY, Num int, Name nvarchar(35)
 GO
 CREATE TABLE seltavo.Class (objid int PRIMARY KEY, num int, Name nvarchar(35), CategoryOID int, MnfrOID int, BrandOID int, Unit1UM nvarchar(10), Unit1Ounces decimal(9,2), Unit2UM nvarchar(10), Unit2Multiplier int, Unit3UM nvarchar(10), Unit3Multiplier int, Unit4UM nvarchar(10), Unit4Multiplier int, StdBuyUnit int, StdSellUnit int, NetCost money, ListPrice money, ComboItem int, Stampable int, TaxStampDenomOID int);
 GO
-CREATE TABLE seltavo.Manufacturer (ObjID int PRIMARY KEY, Code nvarchar(10), Name nvarchar(35), LegalName nvarchar(50), FeinNum nvarchar(20), ManType nvarchar(10), Addr1 nvarchar(50), Addr2 nvarchar(50), City nvarchar(30), St nvarchar(2), Zipcode nvarchar(10), ForMan nvarchar(1), Country nvarchar(30));
+CREATE TABLE seltavo.Manufacturer (ObjID bigint PRIMARY KEY, Code nvarchar(10), Name nvarchar(35), LegalName nvarchar(50), FeinNum nvarchar(20), ManType nvarchar(10), Addr1 nvarchar(50), Addr2 nvarchar(50), City nvarchar(30), St nvarchar(2), Zipcode nvarchar(10), ForMan nvarchar(1), Country nvarchar(30));
 GO
 CREATE TABLE seltavo.Brand (ObjID int IDENTITY(1,1) PRIMARY KEY, Name nvarchar(35), ManufacturerOID int, BrandID nvarchar(20), LegalName nvarchar(50), BrandType nvarchar(20));
 GO
