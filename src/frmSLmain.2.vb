@@ -510,7 +510,7 @@ Partial Public Class frmSLmain
 
             ' Write the new or updated information back to the database.
             If Not mobjCategory.Save Then
-                Throw New Exception("Update Error: " & mobjInvSnapshot.strError)
+                Throw New Exception("Update Error: " & mobjCategory.strError)
             End If
 
         Catch ex As Exception
