@@ -426,6 +426,7 @@ Public Class clsSLBrand
             ' The id is stored before the commit, so after a rollback mlngObjid still holds an id
             ' that was never kept.
             mlngObjid = lngNewID
+            mstrBrand = mstrName
             ' The reader has to be closed before the next command runs on this connection, because
             ' an ADO.NET connection allows only one open reader at a time.
             drResults.Close()

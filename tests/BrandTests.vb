@@ -1,0 +1,71 @@
+''' <summary>
+''' Jobs 5 (manufacturers and brands), 6 (new brand), 7 (assign), 8 (similar items) and 15 (log).
+''' </summary>
+Module BrandTests
+    Private Function CandyForm() As frmSLmain
+        Dim frm As frmSLmain = NewMainForm()
+        frm.cboMnfrCat.SelectedValue = 102
+        Pump()
+        Return frm
+    End Function
+
+    Private Function CreateBrand(ByVal frm As frmSLmain, ByVal strName As String) As Long
+        frm.txtNewBrand.Text = strName
+        Click(frm.btnNewBrand)
+        Return Query("select ObjID from seltavo.Brand where Name = @p0", strName).Rows(0)(0)
+    End Function
+
+    Public Sub TestManufacturersBrandsAndItems()
+        Dim frm As frmSLmain = CandyForm()
+        Check(frm.dgMnfrs.Rows.Count = 1 AndAlso frm.dgMnfrs.Rows(0).Cells("Mnfr").Value = "Sweetland Foods", "the Candy category's one manufacturer")
+        Check(frm.dgMnfrs.Rows(0).Cells("Brands").Value = 3 AndAlso frm.dgMnfrs.Rows(0).Cells("Items").Value = 5, "its Brands and Items counts")
+        Check(frm.cboMnfr.Items.Count = 1, "the class's manufacturer combo bound to the list")
+        Raise(frm.dgMnfrs, "RowEnter", New DataGridViewCellEventArgs(0, 0))
+        Check(String.Join(",", frm.dgBrands.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Brand").Value)) = "Chewtown,Choco Joy", "the manufacturer's Candy brands")
+        Raise(frm.dgBrands, "RowEnter", New DataGridViewCellEventArgs(0, 1))
+        Check(String.Join(",", frm.dgMnfrItems.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Item").Value)) = "Choco Joy Dark Bar,Choco Joy Milk Bar", "the brand's items")
+    End Sub
+
+    Public Sub TestNewBrand()
+        Dim frm As frmSLmain = CandyForm()
+        frm.txtNewBrand.Text = New String("x"c, 36)
+        Raise(frm.txtNewBrand, "Validated", EventArgs.Empty)
+        Check(gcolMessages.Any(Function(m) m.Contains("Brand Name: Invalid length")), "the long name refused")
+        Dim lngID As Long = CreateBrand(frm, "Sweetie")
+        Check(Query("select * from seltavo.Brand B join seltavo.Object O on O.ObjID = B.ObjID and O.ClsID = 57 where B.ObjID = @p0 and B.ManufacturerOID = 302", lngID).Rows.Count = 1, "Brand row of manufacturer 302 with its Object row of class 57")
+        Check(gcolMessages.Last.Contains("Brand created") AndAlso gcolMessages.Last.Contains(lngID.ToString), "the created message")
+    End Sub
+
+    Public Sub TestClickAssignsItemToBrand()
+        Dim frm As frmSLmain = CandyForm()
+        Raise(frm.dgBrands, "RowEnter", New DataGridViewCellEventArgs(0, 1))
+        Dim lngID As Long = CreateBrand(frm, "Sweetie")
+        CellClick(frm.dgMnfrItems, 0, 4)
+        Check(Query("select BrandOID from seltavo.Item where objid = 1007").Rows(0)(0) = lngID, "the clicked item's BrandOID is the new brand")
+    End Sub
+
+    Public Sub TestSimilarItems()
+        Dim frm As frmSLmain = CandyForm()
+        Raise(frm.dgBrands, "RowEnter", New DataGridViewCellEventArgs(0, 1))
+        Click(frm.btnMnfrSimilar)
+        Check(gcolDialogs.Count = 1 AndAlso String.Join(",", CType(gcolDialogs(0), frmSLSimilarItems).dgItems.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Name").Value)) = "Chocolate Chews", "Choco Joy's similar items: other brands' Cho... items")
+        ' A brand just created is the current brand too.
+        CreateBrand(frm, "Chocolate Club")
+        Click(frm.btnMnfrSimilar)
+        Check(gcolDialogs.Count = 2 AndAlso CType(gcolDialogs(1), frmSLSimilarItems).dgItems.Rows.Count = 3, "the new brand's similar items")
+    End Sub
+
+    Public Sub TestLogAndClose()
+        Dim frm As frmSLmain = CandyForm()
+        Query("delete from seltavo.Object where ObjID in (302, 403)")
+        Raise(frm.dgBrands, "RowEnter", New DataGridViewCellEventArgs(0, 1))
+        Raise(frm.dgMnfrs, "RowEnter", New DataGridViewCellEventArgs(0, 0))
+        Click(frm.btnRefreshLog)
+        Check(frm.rtbLog.Text.Contains("Mnfr: 302 -No data found.") AndAlso frm.rtbLog.Text.Contains("Brand: 0 -No data found."), "the manufacturer's and brand's logs")
+        Click(frm.OK_Button)
+        Check(frm.IsDisposed, "OK closes the window")
+        frm = NewMainForm()
+        Click(frm.Cancel_Button)
+        Check(frm.IsDisposed, "Cancel closes the window")
+    End Sub
+End Module
