@@ -102,35 +102,26 @@ Public Class Range
     Public WriteOnly Property Style As Object
         Set(ByVal Value As Object)
             If Not mwb.Styles.mdicStyles.ContainsKey(CStr(Value)) Then Throw New COMException("Unable to set the Style property of the Range class")
-            mwb.Styles.mdicStyles(CStr(Value)).Font.ApplyTo(Styled.Font)
+            mwb.Styles.mdicStyles(CStr(Value)).Font.ApplyTo(mxrng.Style.Font)
         End Set
-    End Property
-    'Whole columns are styled as columns, which ClosedXML does at once.
-    Private ReadOnly Property Styled As IXLStyle
-        Get
-            If mxrng.RangeAddress.FirstAddress.RowNumber = 1 And mxrng.RangeAddress.LastAddress.RowNumber = XLHelper.MaxRowNumber Then
-                Return mxrng.Worksheet.Columns(mxrng.RangeAddress.FirstAddress.ColumnNumber, mxrng.RangeAddress.LastAddress.ColumnNumber).Style
-            End If
-            Return mxrng.Style
-        End Get
     End Property
     Public WriteOnly Property NumberFormat As Object
         Set(ByVal Value As Object)
-            Styled.NumberFormat.Format = CStr(Value)
+            mxrng.Style.NumberFormat.Format = CStr(Value)
         End Set
     End Property
     Public WriteOnly Property HorizontalAlignment As Object
         Set(ByVal Value As Object)
             Select Case CInt(Value)
-                Case XlHAlign.xlHAlignCenter : Styled.Alignment.Horizontal = XLAlignmentHorizontalValues.Center
-                Case XlHAlign.xlHAlignRight : Styled.Alignment.Horizontal = XLAlignmentHorizontalValues.Right
-                Case Else : Styled.Alignment.Horizontal = XLAlignmentHorizontalValues.Left
+                Case XlHAlign.xlHAlignCenter : mxrng.Style.Alignment.Horizontal = XLAlignmentHorizontalValues.Center
+                Case XlHAlign.xlHAlignRight : mxrng.Style.Alignment.Horizontal = XLAlignmentHorizontalValues.Right
+                Case Else : mxrng.Style.Alignment.Horizontal = XLAlignmentHorizontalValues.Left
             End Select
         End Set
     End Property
     Public WriteOnly Property VerticalAlignment As Object
         Set(ByVal Value As Object)
-            Styled.Alignment.Vertical = XLAlignmentVerticalValues.Center
+            mxrng.Style.Alignment.Vertical = XLAlignmentVerticalValues.Center
         End Set
     End Property
     Public WriteOnly Property ColumnWidth As Object
@@ -214,7 +205,7 @@ Public Class Font
     End Property
     Private Sub Keep(ByVal pstrKey As String, ByVal pobjValue As Object)
         mdicSet(pstrKey) = pobjValue
-        If mxrng IsNot Nothing Then ApplyTo(Styled.Font)
+        If mxrng IsNot Nothing Then ApplyTo(mxrng.Style.Font)
     End Sub
     Friend Sub ApplyTo(ByVal pxfnt As IXLFont)
         For Each pkv As KeyValuePair(Of String, Object) In mdicSet
