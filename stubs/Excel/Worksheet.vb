@@ -102,26 +102,35 @@ Public Class Range
     Public WriteOnly Property Style As Object
         Set(ByVal Value As Object)
             If Not mwb.Styles.mdicStyles.ContainsKey(CStr(Value)) Then Throw New COMException("Unable to set the Style property of the Range class")
-            mwb.Styles.mdicStyles(CStr(Value)).Font.ApplyTo(mxrng.Style.Font)
+            mwb.Styles.mdicStyles(CStr(Value)).Font.ApplyTo(Styled.Font)
         End Set
+    End Property
+    'Whole columns are styled as columns, which ClosedXML does at once.
+    Private ReadOnly Property Styled As IXLStyle
+        Get
+            If mxrng.RangeAddress.FirstAddress.RowNumber = 1 And mxrng.RangeAddress.LastAddress.RowNumber = XLHelper.MaxRowNumber Then
+                Return mxrng.Worksheet.Columns(mxrng.RangeAddress.FirstAddress.ColumnNumber, mxrng.RangeAddress.LastAddress.ColumnNumber).Style
+            End If
+            Return mxrng.Style
+        End Get
     End Property
     Public WriteOnly Property NumberFormat As Object
         Set(ByVal Value As Object)
-            mxrng.Style.NumberFormat.Format = CStr(Value)
+            Styled.NumberFormat.Format = CStr(Value)
         End Set
     End Property
     Public WriteOnly Property HorizontalAlignment As Object
         Set(ByVal Value As Object)
             Select Case CInt(Value)
-                Case XlHAlign.xlHAlignCenter : mxrng.Style.Alignment.Horizontal = XLAlignmentHorizontalValues.Center
-                Case XlHAlign.xlHAlignRight : mxrng.Style.Alignment.Horizontal = XLAlignmentHorizontalValues.Right
-                Case Else : mxrng.Style.Alignment.Horizontal = XLAlignmentHorizontalValues.Left
+                Case XlHAlign.xlHAlignCenter : Styled.Alignment.Horizontal = XLAlignmentHorizontalValues.Center
+                Case XlHAlign.xlHAlignRight : Styled.Alignment.Horizontal = XLAlignmentHorizontalValues.Right
+                Case Else : Styled.Alignment.Horizontal = XLAlignmentHorizontalValues.Left
             End Select
         End Set
     End Property
     Public WriteOnly Property VerticalAlignment As Object
         Set(ByVal Value As Object)
-            mxrng.Style.Alignment.Vertical = XLAlignmentVerticalValues.Center
+            Styled.Alignment.Vertical = XLAlignmentVerticalValues.Center
         End Set
     End Property
     Public WriteOnly Property ColumnWidth As Object
@@ -133,7 +142,7 @@ Public Class Range
     End Property
     Public ReadOnly Property Font As Font
         Get
-            Return New Font(mxrng)
+            Return New Font(Styled)
         End Get
     End Property
     Public ReadOnly Property Count As Integer
@@ -172,11 +181,11 @@ End Class
 
 'A range's font applies each setting at once; a style's font keeps them for the ranges given that style.
 Public Class Font
-    Private mxrng As IXLRange
+    Private mxst As IXLStyle
     Private mdicSet As New Dictionary(Of String, Object)
     Public Property ColorIndex As Object
-    Friend Sub New(Optional ByVal pxrng As IXLRange = Nothing)
-        mxrng = pxrng
+    Friend Sub New(Optional ByVal pxst As IXLStyle = Nothing)
+        mxst = pxst
     End Sub
     Public WriteOnly Property Name As Object
         Set(ByVal Value As Object)
@@ -205,7 +214,7 @@ Public Class Font
     End Property
     Private Sub Keep(ByVal pstrKey As String, ByVal pobjValue As Object)
         mdicSet(pstrKey) = pobjValue
-        If mxrng IsNot Nothing Then ApplyTo(mxrng.Style.Font)
+        If mxst IsNot Nothing Then ApplyTo(mxst.Font)
     End Sub
     Friend Sub ApplyTo(ByVal pxfnt As IXLFont)
         For Each pkv As KeyValuePair(Of String, Object) In mdicSet
