@@ -573,7 +573,10 @@ NextRow:
             LoadDatatableFromExcel = True
         Catch ex As Exception
             mstrError = ex.Message
-            mclsExcel.WSValueCR(mintImportColMax + 3, 1, "")
+            ' Every import ends here, at the first empty row. Mono's grid takes no columns that its
+            ' bound table gains later, so the table's view is bound once they exist.
+            dgNewItems.DataSource = mdtNewItems.DefaultView
+            mclsExcel.WSValueCR(mintItemOIDCol + 3, 1, "")
             LoadDatatableFromExcel = False
         End Try
     End Function
