@@ -44,10 +44,9 @@ Partial Public Class frmSLmain
 
         Try
 
-            ' One clsSLExcel is kept for the form's lifetime and reused by later exports.
-            If mclsExcel Is Nothing Then
-                mclsExcel = New clsSLExcel
-            End If
+            ' Each export takes a new clsSLExcel, so its styles are added to the report workbook
+            ' rather than kept from a workbook opened before.
+            mclsExcel = New clsSLExcel
 
             mclsExcel.strPathFile = mstrFileName
 
