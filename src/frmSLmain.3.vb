@@ -149,6 +149,13 @@ Partial Public Class frmSLmain
     End Sub
 
     Private Sub btnBrandAssign_Click(sender As Object, e As System.EventArgs) Handles btnBrandAssign.Click
+        Try
+            Dim plngOID As Long = CLng(txtBrandAssign.Text.Trim)
+            lblBrandAssign.Text = "Assign Item: " & plngOID
+            If Not mobjBrand.AssignItem(plngOID) Then MsgBox("Can't assign item.")
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
 #Region " Tab 2 Inv Snapshot "
@@ -338,6 +345,10 @@ Partial Public Class frmSLmain
         ' This needs a brand to have been loaded or created, because mobjBrand is read with no
         ' check.
         rtbLog.Text &= mobjBrand.strLog
+    End Sub
+
+    Private Sub btnClearLog_Click(sender As Object, e As System.EventArgs) Handles btnClearLog.Click
+        rtbLog.Text = ""
     End Sub
 
     Private Sub dgMnfrs_CellContentClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgMnfrs.CellContentClick

@@ -42,6 +42,12 @@ Module BrandTests
         Dim lngID As Long = CreateBrand(frm, "Sweetie")
         CellClick(frm.dgMnfrItems, 0, 4)
         Check(Query("select BrandOID from seltavo.Item where objid = 1007").Rows(0)(0) = lngID, "the clicked item's BrandOID is the new brand")
+        frm.txtBrandAssign.Text = "1006"
+        Click(frm.btnBrandAssign)
+        Check(Query("select BrandOID from seltavo.Item where objid = 1006").Rows(0)(0) = lngID AndAlso frm.lblBrandAssign.Text = "Assign Item: 1006", "the typed item's BrandOID is the new brand")
+        frm.txtBrandAssign.Text = "abc"
+        Click(frm.btnBrandAssign)
+        Check(gcolMessages.Last.Contains("abc"), "text that is no number gives a message")
     End Sub
 
     Public Sub TestSimilarItems()
@@ -62,6 +68,8 @@ Module BrandTests
         Raise(frm.dgMnfrs, "RowEnter", New DataGridViewCellEventArgs(0, 0))
         Click(frm.btnRefreshLog)
         Check(frm.rtbLog.Text.Contains("Mnfr: 302 -No data found.") AndAlso frm.rtbLog.Text.Contains("Brand: 0 -No data found."), "the manufacturer's and brand's logs")
+        Click(frm.btnClearLog)
+        Check(frm.rtbLog.Text = "", "Clear Log empties the log")
         Click(frm.OK_Button)
         Check(frm.IsDisposed, "OK closes the window")
         frm = NewMainForm()
