@@ -353,9 +353,11 @@ Public Class Session
 
     Private Shared Function Coerce(ByVal v As Object, ByVal t As String) As Object
         If TypeOf v Is DBNull Then Return v
-        If t.Contains("int") OrElse t = "bit" Then Return CLng(Math.Truncate(Convert.ToDouble(v, Inv)))
-        If t.Contains("char") OrElse t.Contains("text") Then Return Convert.ToString(v, Inv)
-        If t.Contains("money") OrElse t.StartsWith("dec") OrElse t.StartsWith("num") OrElse t.StartsWith("float") OrElse t = "real" Then Return Convert.ToDouble(v, Inv)
+        Select Case TypeAffinity(t)
+            Case "INTEGER" : Return CLng(Math.Truncate(Convert.ToDouble(v, Inv)))
+            Case "TEXT" : Return Convert.ToString(v, Inv)
+            Case "REAL" : Return Convert.ToDouble(v, Inv)
+        End Select
         Return v
     End Function
 
@@ -475,6 +477,11 @@ Public Class Session
         End If
         Dim t As String = Nothing
         If Not mTypes.TryGetValue(col, t) Then Return Nothing
+        Return TypeAffinity(t)
+    End Function
+
+    ' the SQLite affinity of a declared SQL Server type (lower case), or Nothing
+    Private Shared Function TypeAffinity(ByVal t As String) As String
         If t.Contains("int") OrElse t = "bit" Then Return "INTEGER"
         If t.Contains("char") OrElse t.Contains("text") Then Return "TEXT"
         If t.Contains("money") OrElse t.StartsWith("dec") OrElse t.StartsWith("num") OrElse t.StartsWith("float") OrElse t = "real" Then Return "REAL"
