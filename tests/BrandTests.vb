@@ -21,9 +21,9 @@ Module BrandTests
         Check(frm.dgMnfrs.Rows(0).Cells("Brands").Value = 3 AndAlso frm.dgMnfrs.Rows(0).Cells("Items").Value = 5, "its Brands and Items counts")
         Check(frm.cboMnfr.Items.Count = 1, "the class's manufacturer combo bound to the list")
         Raise(frm.dgMnfrs, "RowEnter", New DataGridViewCellEventArgs(0, 0))
-        Check(String.Join(",", frm.dgBrands.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Brand").Value)) = "Chewtown,Choco Joy", "the manufacturer's Candy brands")
+        Check(Column(frm.dgBrands, "Brand") = "Chewtown,Choco Joy", "the manufacturer's Candy brands")
         Raise(frm.dgBrands, "RowEnter", New DataGridViewCellEventArgs(0, 1))
-        Check(String.Join(",", frm.dgMnfrItems.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Item").Value)) = "Choco Joy Dark Bar,Choco Joy Milk Bar", "the brand's items")
+        Check(Column(frm.dgMnfrItems, "Item") = "Choco Joy Dark Bar,Choco Joy Milk Bar", "the brand's items")
     End Sub
 
     Public Sub TestNewBrand()
@@ -54,7 +54,7 @@ Module BrandTests
         Dim frm As frmSLmain = CandyForm()
         Raise(frm.dgBrands, "RowEnter", New DataGridViewCellEventArgs(0, 1))
         Click(frm.btnMnfrSimilar)
-        Check(gcolDialogs.Count = 1 AndAlso String.Join(",", CType(gcolDialogs(0), frmSLSimilarItems).dgItems.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Name").Value)) = "Chocolate Chews", "Choco Joy's similar items: other brands' Cho... items")
+        Check(gcolDialogs.Count = 1 AndAlso Column(CType(gcolDialogs(0), frmSLSimilarItems).dgItems, "Name") = "Chocolate Chews", "Choco Joy's similar items: other brands' Cho... items")
         ' A brand just created is the current brand too.
         CreateBrand(frm, "Chocolate Club")
         Click(frm.btnMnfrSimilar)

@@ -4,10 +4,6 @@ Imports System.Drawing
 ''' Job 3 (categories) and job 4 (edit a category).
 ''' </summary>
 Module CategoryTests
-    Private Function Names(ByVal dg As DataGridView) As String
-        Return String.Join(",", dg.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Name").Value)))
-    End Function
-
     Private Sub CheckValidated(ByVal txt As TextBox, ByVal strText As String, ByVal strMessage As String)
         txt.Text = strText
         gcolMessages.Clear()
@@ -17,14 +13,14 @@ Module CategoryTests
 
     Public Sub TestCategoriesListClassesAndItems()
         Dim frm As frmSLmain = NewMainForm()
-        Check(Names(frm.dgCats) = "Beverages,Candy,Cigarettes,Snacks", "non-deleted categories by name")
+        Check(Column(frm.dgCats, "Name") = "Beverages,Candy,Cigarettes,Snacks", "non-deleted categories by name")
         Check(frm.dgCats.Rows(2).DefaultCellStyle.BackColor = Color.Green AndAlso frm.dgCats.Rows(0).DefaultCellStyle.BackColor <> Color.Green, "only the MSA category green")
         CellClick(frm.dgCats, 0)
-        Check(Names(frm.dgClasses) = "Soda 12oz Cans,Soda 2 Liter", "the category's non-deleted classes")
+        Check(Column(frm.dgClasses, "Name") = "Soda 12oz Cans,Soda 2 Liter", "the category's non-deleted classes")
         CellClick(frm.dgClasses, 0)
         Check(frm.txtClsName.Text = "Soda 12oz Cans" AndAlso frm.txtU2UM.Text = "CS" AndAlso frm.txtU2QM.Text = "24" AndAlso frm.txtPSize.Text = "12", "class units and size")
         Check(Val(frm.txtNC.Text) = 8.4 AndAlso Val(frm.txtLP.Text) = 10.99 AndAlso CLng(frm.cboMnfr.SelectedValue) = 301, "class cost, price and manufacturer")
-        Check(Names(frm.dgItems) = "Fizz Cola 12oz,Fizz Lemon 12oz", "the class's non-deleted items")
+        Check(Column(frm.dgItems, "Name") = "Fizz Cola 12oz,Fizz Lemon 12oz", "the class's non-deleted items")
     End Sub
 
     Public Sub TestEditCategory()

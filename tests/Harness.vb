@@ -120,6 +120,13 @@ Module Harness
         Return dt
     End Function
 
+    ''' <summary>
+    ''' A grid column's values, joined by commas.
+    ''' </summary>
+    Public Function Column(ByVal dg As DataGridView, ByVal strColumn As String) As String
+        Return String.Join(",", dg.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells(strColumn).Value)))
+    End Function
+
     Public Sub Check(ByVal blnCondition As Boolean, ByVal strWhat As String)
         If Not blnCondition Then Throw New Exception("Expected: " & strWhat)
     End Sub

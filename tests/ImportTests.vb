@@ -40,10 +40,6 @@ Module ImportTests
         Return CStr(app.ActiveWorkbook.ActiveSheet.Range(strCell).Value)
     End Function
 
-    Private Function Column(ByVal dg As DataGridView, ByVal strColumn As String) As String
-        Return String.Join(",", dg.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(strColumn).Value.ToString))
-    End Function
-
     Public Sub TestImportMatchesRowsAndWritesTheSheet()
         Dim frm As frmSLmain = ImportForm()
         Check(frm.cboExcelFiles.Items.Contains("ImportTest.xlsx"), "the Import folder's spreadsheet listed")

@@ -15,10 +15,6 @@ Module SnapshotTests
         Return String.Join(",", frm.clbSnap.Items.Cast(Of Object).Select(Function(o) frm.clbSnap.GetItemText(o)))
     End Function
 
-    Private Function Cells(ByVal frm As frmSLmain, ByVal strColumn As String) As String
-        Return String.Join(",", frm.dgSnap.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(strColumn).Value)))
-    End Function
-
     Public Sub TestSnapshotListsLocationsAndItems()
         Dim frm As frmSLmain = NewMainForm()
         frm.cboSnap.SelectedIndex = 0
@@ -26,12 +22,12 @@ Module SnapshotTests
         frm.cboSnap.SelectedIndex = 1
         Check(Locations(frm) = "A01,B02,C03", "by location lists all locations")
         ClickLocation(frm, "B02")
-        Check(Cells(frm, "ItemOID") = "1004,1006,1007,1005,1008" AndAlso Cells(frm, "SSQOH") = "36,2,-1,5,0", "the checked location's items with SSQOH in the sell unit")
+        Check(Column(frm.dgSnap, "ItemOID") = "1004,1006,1007,1005,1008" AndAlso Column(frm.dgSnap, "SSQOH") = "36,2,-1,5,0", "the checked location's items with SSQOH in the sell unit")
         frm.chkExcludeZeros.Checked = True
         Pump()
-        Check(Cells(frm, "ItemOID") = "1004,1006,1007,1005", "Exclude Zeros drops the zero row")
+        Check(Column(frm.dgSnap, "ItemOID") = "1004,1006,1007,1005", "Exclude Zeros drops the zero row")
         Click(frm.btnSelectAll)
-        Check(Cells(frm, "SlotLoc") = "A01,A01,B02,B02,B02,B02,C03,C03", "Select All lists every location's items")
+        Check(Column(frm.dgSnap, "SlotLoc") = "A01,A01,B02,B02,B02,B02,C03,C03", "Select All lists every location's items")
         Click(frm.btnClearAll)
         Check(frm.dgSnap.Rows.Count = 0, "Clear All empties the grid")
     End Sub
