@@ -94,11 +94,12 @@ Public Class clsSLSettings
         End Try
     End Function
     ''' <summary>
-    ''' Appends to text held in memory; no file is written here.
+    ''' Appends to text held in memory, when pintLevel is at or above the selected level; no file is
+    ''' written here.
     ''' </summary>
     Public Function WriteToLogFile(ByVal pintLevel As Integer, ByVal pstrText As String) As Boolean
         Try
-            mstrLogFile = mstrLogFile & pstrText & vbNewLine
+            If pintLevel >= mintSelectedLevel Then mstrLogFile = mstrLogFile & pstrText & vbNewLine
             Return True
         Catch excpt As Exception
             mstrError = excpt.Message
@@ -263,7 +264,7 @@ Public Class clsSLSettings
             If LoadRegistryValueWithEncryption("DatabaseName", stgTemp, mstrDatabaseName, mstrError) Then
                 mstrDatabaseName = stgTemp.Trim
             Else
-                mstrDatabaseName = "[ServerName]\SQLExpress"
+                mstrDatabaseName = "[DatabaseName]"
             End If
 
             stgTemp = ""

@@ -102,11 +102,6 @@ Module modRegistry
 
             strVD = Registry.GetValue(gstrHKEY, strVN, "")
 
-            ' pstrVD is set from what was read, before any default is written. When nothing is
-            ' stored yet, the caller gets a blank value, or Nothing if the key is missing, and the
-            ' default only appears on a later call.
-            pstrVD = RegistryDecrypt(strVD)
-
             ' The default written below is already encoded, so it decodes correctly on the next
             ' read.
             If strVD Is Nothing Then
@@ -138,6 +133,9 @@ Module modRegistry
 
 
             End If
+            ' pstrVD is set after any default is written, so when nothing is stored yet the caller
+            ' gets the default.
+            pstrVD = RegistryDecrypt(strVD)
 
             Return True
 

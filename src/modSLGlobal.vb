@@ -166,7 +166,7 @@ Module modSLGlobal
     Public gstrDBPass As String = ""
     Public gstrError As String = ""
 
-    Public gclsSLSettings As clsSLSettings = New clsSLSettings
+    Public gclsSLSettings As clsSLSettings
     Public gdateExpiration As Date = CDate("5/31/2050")             'Hard Coded Expiry Date for the Software
     ''' <summary>
     ''' This is a different sentinel from datecSELTAVONull, so a date set with one does not match a
@@ -219,10 +219,10 @@ Module modSLGlobal
     ''' </summary>
     Public ReadOnly Property gstrMasterCnn() As String
         Get
-            ' This is always a SQL login to the master database, regardless of gblnCnnTrusted or
-            ' gstrDBUser.
+            ' This is always a SQL login to the master database, as the user in gstrDBUser,
+            ' regardless of gblnCnnTrusted.
             gstrMasterCnn = "Data Source=" & gclsSLSettings.strDBServerName & _
-                            ";Database=Master;User ID=sa; password=YOUR_SA_PASSWORD;"
+                            ";Database=Master;User ID=" & gstrDBUser & "; password=" & gstrDBPass & ";"
         End Get
     End Property
     ''' <summary>
@@ -237,10 +237,10 @@ Module modSLGlobal
             If gblnCnnTrusted Then
                 gstrAdminCnn = gstrCnnTrusted
             Else
-                ' The login here is fixed and does not use the value in gstrDBUser.
+                ' The user in gstrDBUser logs on; with none set, the built-in login does.
                 gstrAdminCnn = "Data Source=" & gclsSLSettings.strDBServerName & _
                                ";Database=" & gclsSLSettings.strDatabaseName & _
-                               ";User ID=sa; password=YOUR_SA_PASSWORD;"
+                               ";User ID=" & If(gstrDBUser.Trim <> "", gstrDBUser & "; password=" & gstrDBPass, "sa; password=YOUR_SA_PASSWORD") & ";"
             End If
         End Get
     End Property
@@ -272,7 +272,7 @@ Module modSLGlobal
             Else
                 gstrCnn = "Data Source=" & gclsSLSettings.strDBServerName & _
                           ";Database=" & gclsSLSettings.strDatabaseName & _
-                          ";User ID=seltavo; password=YOUR_PASSWORD;"
+                          ";User ID=" & If(gstrDBUser.Trim <> "", gstrDBUser & "; password=" & gstrDBPass, "seltavo; password=YOUR_PASSWORD") & ";"
             End If
         End Get
     End Property
@@ -290,8 +290,8 @@ Module modSLGlobal
         ' returned every time.
         Try
             If gcnn Is Nothing Then gcnn = New SqlConnection
-            gcnn.ConnectionString = gstrCnn
             If gcnn.State <> ConnectionState.Open Then
+                gcnn.ConnectionString = gstrCnn
                 gcnn.Open()
             End If
             Return gcnn

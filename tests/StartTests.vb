@@ -18,5 +18,8 @@ Module StartTests
         objSettings.LoadGlobalRegistrySettings()
         Check(objSettings.strDBServerName = "127.0.0.1,1" AndAlso objSettings.strDatabaseName = "Saved" AndAlso Not objSettings.blnTrustedCnn, "the saved settings read back")
         Check(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\SELTAVO\SUPPLYLOGIC\", "DatabaseName", Nothing) Is Nothing, "names stored encoded")
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\SELTAVO\SUPPLYLOGIC")
+        objSettings = New clsSLSettings
+        Check(objSettings.LoadGlobalRegistrySettings() AndAlso objSettings.strDatabaseName = "Carolina", "a value not stored yet reads as its default")
     End Sub
 End Module
