@@ -491,7 +491,7 @@ Public Class clsSLExcel
         Dim i As Integer
         Try
             For i = 1 To mapp.Worksheets.Count
-                If mapp.Worksheets(i).ToString = pstrname Then
+                If mapp.Worksheets(i).Name = pstrname Then
                     mws(i) = mapp.Worksheets(i)
                     blnFound = True
                     Exit For
