@@ -818,8 +818,8 @@ Public Class clsSLExcel
                     Return r.ToString
                 End If
             Next
-            ' A value found in neither pass returns "4", the first data row.
-            Return 4
+            ' A value found in neither pass returns "0", as the early stops above do.
+            Return 0
         Catch ex As Exception
             Me.mstrError = ex.Message
             Return strvalue
