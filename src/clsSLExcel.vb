@@ -1997,10 +1997,10 @@ Public Class clsSLExcel
             ' Clears the contents and formatting of every row on the active sheet.
             CType(mapp.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Rows.Clear()
 
-            For i = 0 To mapp.Charts.Count
+            For i = mapp.ActiveWorkbook.ActiveSheet.ChartObjects.Count To 1 Step -1
                 Try
                     mapp.ActiveWorkbook.ActiveSheet.ChartObjects(i).Activate()
-                    mapp.ActiveWorkbook.ActiveSheet.Parent.Delete()
+                    mapp.ActiveWorkbook.ActiveSheet.ChartObjects(i).Delete()
                 Catch ex As Exception
                     mstrError = ex.Message
                 End Try
@@ -2008,7 +2008,7 @@ Public Class clsSLExcel
             'If chart object doesn't exists, it will permanently take charts available on sheet.
             Try
                 mapp.ActiveWorkbook.ActiveSheet.ChartObjects("Chart 1").Activate()
-                mapp.ActiveWorkbook.ActiveSheet.Parent.Delete()
+                mapp.ActiveWorkbook.ActiveSheet.ChartObjects("Chart 1").Delete()
             Catch ex As Exception
                 mstrError = ex.Message
             End Try
