@@ -1242,7 +1242,7 @@ Public Class clsSLExcel
                 ' the error is recorded and a new chart is still added.
                 chart = mapp.ActiveChart
                 If chart Is Nothing Then
-                    chart = wks.ChartObjects("Chart 1")
+                    chart = wks.ChartObjects("Chart 1").Chart
                 End If
                 chart.Delete()
             Catch ex As Exception
