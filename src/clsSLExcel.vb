@@ -826,13 +826,13 @@ Public Class clsSLExcel
         End Try
     End Function
 
-    'ADD A DATA BAR TO THE FIRST FORMAT CONDITION OF THE COLUMN
+    'ADD A DATA BAR TO THE FORMAT CONDITIONS OF THE COLUMN
     Public Sub WSCondFormatCol(ByVal pstrCol As String, ByVal pstrValue1 As String, ByVal pstrValue2 As String)
         Dim rng As Excel.Range
 
         rng = mapp.ActiveSheet.Range(pstrCol)
         Try
-            rng.FormatConditions(1).AddDatabar()
+            rng.FormatConditions.AddDatabar()
         Catch ex As Exception
             mstrError = ex.Message
         End Try
