@@ -1462,7 +1462,7 @@ Public Class clsSLExcel
 
             'STATE DATA FIELD TO DISPLAY, DATA CALCULATION TO INITIAL SUM, THEN NUMBER AND CURRENCY FORMATT OF DATA.
             For i As Integer = 0 To pint
-                If Me.strDataField(i).Length > 0 Then
+                If Len(Me.strDataField(i)) > 0 Then
                     Try
                         pt.PivotFields(Me.strDataField(i)).Orientation = Excel.XlPivotFieldOrientation.xlDataField
                         'DATA FIELD CALC METHOD
