@@ -1198,8 +1198,9 @@ Public Class clsSLExcel
         xlPic = System.Drawing.Image.FromFile(pstrFile)
         ' A width of 0 means the cell's width.
         If psngWidth = 0 Then psngWidth = rng.Width
-        If psngXPos = 0 Then psngXPos = rng.Left
-        mapp.ActiveSheet.Shapes.AddPicture(pstrFile, False, True, rng.Left + psngXPos, rng.Top + psngYPos, psngWidth, psngHeight - psngSpace)
+        ' psngXPos and psngYPos move the picture right and down from the cell's top-left corner.
+        psngXPos = rng.Left + psngXPos
+        mapp.ActiveSheet.Shapes.AddPicture(pstrFile, False, True, psngXPos, rng.Top + psngYPos, psngWidth, psngHeight - psngSpace)
 
     End Sub
 
