@@ -1163,6 +1163,7 @@ Public Class clsSLExcel
         ' Loading the image first makes a missing or unreadable file throw before anything is
         ' added to the sheet.
         xlPic = System.Drawing.Image.FromFile(pstrFile)
+        xlPic.Dispose()
         ' The picture is embedded, not linked, so the file is not needed after this. It fills the
         ' cell's width and its height less psngSpace; for example, a 15-point row with 3 points of
         ' space gives 12.
@@ -1180,6 +1181,7 @@ Public Class clsSLExcel
         rng = mapp.ActiveSheet.Range(pstrCR)
         pstrFile = pstrFilename
         xlPic = System.Drawing.Image.FromFile(pstrFile)
+        xlPic.Dispose()
         ' The height comes from psngHeight less psngSpace, not from the cell. psngYPos moves the
         ' picture down from the cell's top.
         mapp.ActiveSheet.Shapes.AddPicture(pstrFile, False, True, rng.Left, rng.Top + psngYPos, rng.Width, psngHeight - psngSpace)
@@ -1196,6 +1198,7 @@ Public Class clsSLExcel
         rng = mapp.ActiveSheet.Range(pstrCR)
         pstrFile = pstrFilename
         xlPic = System.Drawing.Image.FromFile(pstrFile)
+        xlPic.Dispose()
         ' A width of 0 means the cell's width.
         If psngWidth = 0 Then psngWidth = rng.Width
         ' psngXPos and psngYPos move the picture right and down from the cell's top-left corner.
