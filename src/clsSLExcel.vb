@@ -491,7 +491,7 @@ Public Class clsSLExcel
         Dim i As Integer
         Try
             For i = 1 To mapp.Worksheets.Count
-                If mapp.Worksheets(i).ToString = pstrname Then
+                If mapp.Worksheets(i).Name = pstrname Then
                     mws(i) = mapp.Worksheets(i)
                     blnFound = True
                     Exit For
@@ -818,21 +818,21 @@ Public Class clsSLExcel
                     Return r.ToString
                 End If
             Next
-            ' A value found in neither pass returns "4", the first data row.
-            Return 4
+            ' A value found in neither pass returns "0", as the early stops above do.
+            Return 0
         Catch ex As Exception
             Me.mstrError = ex.Message
             Return strvalue
         End Try
     End Function
 
-    'ADD A DATA BAR TO THE FIRST FORMAT CONDITION OF THE COLUMN
+    'ADD A DATA BAR TO THE FORMAT CONDITIONS OF THE COLUMN
     Public Sub WSCondFormatCol(ByVal pstrCol As String, ByVal pstrValue1 As String, ByVal pstrValue2 As String)
         Dim rng As Excel.Range
 
         rng = mapp.ActiveSheet.Range(pstrCol)
         Try
-            rng.FormatConditions(1).AddDatabar()
+            rng.FormatConditions.AddDatabar()
         Catch ex As Exception
             mstrError = ex.Message
         End Try
@@ -1163,6 +1163,7 @@ Public Class clsSLExcel
         ' Loading the image first makes a missing or unreadable file throw before anything is
         ' added to the sheet.
         xlPic = System.Drawing.Image.FromFile(pstrFile)
+        xlPic.Dispose()
         ' The picture is embedded, not linked, so the file is not needed after this. It fills the
         ' cell's width and its height less psngSpace; for example, a 15-point row with 3 points of
         ' space gives 12.
@@ -1180,6 +1181,7 @@ Public Class clsSLExcel
         rng = mapp.ActiveSheet.Range(pstrCR)
         pstrFile = pstrFilename
         xlPic = System.Drawing.Image.FromFile(pstrFile)
+        xlPic.Dispose()
         ' The height comes from psngHeight less psngSpace, not from the cell. psngYPos moves the
         ' picture down from the cell's top.
         mapp.ActiveSheet.Shapes.AddPicture(pstrFile, False, True, rng.Left, rng.Top + psngYPos, rng.Width, psngHeight - psngSpace)
@@ -1196,10 +1198,12 @@ Public Class clsSLExcel
         rng = mapp.ActiveSheet.Range(pstrCR)
         pstrFile = pstrFilename
         xlPic = System.Drawing.Image.FromFile(pstrFile)
+        xlPic.Dispose()
         ' A width of 0 means the cell's width.
         If psngWidth = 0 Then psngWidth = rng.Width
-        If psngXPos = 0 Then psngXPos = rng.Left
-        mapp.ActiveSheet.Shapes.AddPicture(pstrFile, False, True, rng.Left + psngXPos, rng.Top + psngYPos, psngWidth, psngHeight - psngSpace)
+        ' psngXPos and psngYPos move the picture right and down from the cell's top-left corner.
+        psngXPos = rng.Left + psngXPos
+        mapp.ActiveSheet.Shapes.AddPicture(pstrFile, False, True, psngXPos, rng.Top + psngYPos, psngWidth, psngHeight - psngSpace)
 
     End Sub
 
@@ -1242,7 +1246,7 @@ Public Class clsSLExcel
                 ' the error is recorded and a new chart is still added.
                 chart = mapp.ActiveChart
                 If chart Is Nothing Then
-                    chart = wks.ChartObjects("Chart 1")
+                    chart = wks.ChartObjects("Chart 1").Chart
                 End If
                 chart.Delete()
             Catch ex As Exception
@@ -1462,7 +1466,7 @@ Public Class clsSLExcel
 
             'STATE DATA FIELD TO DISPLAY, DATA CALCULATION TO INITIAL SUM, THEN NUMBER AND CURRENCY FORMATT OF DATA.
             For i As Integer = 0 To pint
-                If Me.strDataField(i).Length > 0 Then
+                If Len(Me.strDataField(i)) > 0 Then
                     Try
                         pt.PivotFields(Me.strDataField(i)).Orientation = Excel.XlPivotFieldOrientation.xlDataField
                         'DATA FIELD CALC METHOD
@@ -1997,10 +2001,10 @@ Public Class clsSLExcel
             ' Clears the contents and formatting of every row on the active sheet.
             CType(mapp.ActiveWorkbook.ActiveSheet, Excel.Worksheet).Rows.Clear()
 
-            For i = 0 To mapp.Charts.Count
+            For i = mapp.ActiveWorkbook.ActiveSheet.ChartObjects.Count To 1 Step -1
                 Try
                     mapp.ActiveWorkbook.ActiveSheet.ChartObjects(i).Activate()
-                    mapp.ActiveWorkbook.ActiveSheet.Parent.Delete()
+                    mapp.ActiveWorkbook.ActiveSheet.ChartObjects(i).Delete()
                 Catch ex As Exception
                     mstrError = ex.Message
                 End Try
@@ -2008,7 +2012,7 @@ Public Class clsSLExcel
             'If chart object doesn't exists, it will permanently take charts available on sheet.
             Try
                 mapp.ActiveWorkbook.ActiveSheet.ChartObjects("Chart 1").Activate()
-                mapp.ActiveWorkbook.ActiveSheet.Parent.Delete()
+                mapp.ActiveWorkbook.ActiveSheet.ChartObjects("Chart 1").Delete()
             Catch ex As Exception
                 mstrError = ex.Message
             End Try
