@@ -881,9 +881,9 @@ Public Class clsMelriVexSnapshot
     End Property
     ''' <summary>
     ''' Type 1 makes one batch per comma-separated entry in strLocs; any other type makes a single
-    ''' batch. Each per-location batch gets every row now in mdtItemsDB, not only the rows of that
-    ''' location. The results of the create calls are not checked, so this returns True unless one
-    ''' of them throws. A rolled-back batch shows only in the log file.
+    ''' batch. Each per-location batch gets only the rows in mdtItemsDB of that location. The
+    ''' results of the create calls are not checked, so this returns True unless one of them
+    ''' throws. A rolled-back batch shows only in the log file.
     ''' </summary>
     Public Function CreateInvBatches() As Boolean
         Try
@@ -1064,8 +1064,9 @@ Public Class clsMelriVexSnapshot
         End Try
     End Function
     ''' <summary>
-    ''' Same steps and transaction as CreateInvBatch. pstrLoc is used only for the batch
-    ''' description, not to pick detail rows.
+    ''' Same steps and transaction as CreateInvBatch. pstrLoc, one quoted entry of strLocs, names
+    ''' the batch and picks its detail rows: only the rows whose SlotLoc is that location, in
+    ''' lines numbered from 1.
     ''' </summary>
     Public Function CreateInvBatchByLoc(ByVal pstrLoc As String) As Boolean
         Dim sqlCBBatch As New SqlCommand
@@ -1169,7 +1170,8 @@ Public Class clsMelriVexSnapshot
                 Dim intRow As Integer
                 For intRow = 0 To mdtItemsDB.Rows.Count - 1
                     row = mdtItemsDB.Rows(intRow)
-                    intLine = intRow + 1
+                    If String.Compare(row.Item("SlotLoc").ToString.Trim, pstrLoc.Trim.Trim(Convert.ToChar("'")).Trim, True) <> 0 Then Continue For
+                    intLine = intLine + 1
                     strSQL = sqlCreateInvBatchDetail(row, intObjID, intLine)
                     sqlCBBatchline = New SqlCommand(strSQL, sqlCNFacil)
                     sqlCBBatchline.Transaction = sqlTXN

@@ -48,7 +48,7 @@ Module SnapshotTests
             "(select group_concat(D.ItemOID || ':' || D.Unit2Qty, ',') from seltavo.InvBatchDetail D where D.BatchOID = B.ObjID) as Lines from seltavo.InvBatch B order by B.ObjID")
         Check(dt.Rows.Count = 3 AndAlso dt.Rows.Cast(Of DataRow).All(Function(r) r("BatchID") = r("ObjID") AndAlso r("Objs") = 1), "three batches renumbered, each with its Object row")
         Check(dt.Rows(0)("BatchDesc") = "Fix Negatives-A01,B02" AndAlso dt.Rows(0)("Lines") = "1002:999,1007:999", "one batch for all, negatives as 999")
-        Check(dt.Rows(1)("BatchDesc") = "Fix Negatives-Loc: A01" AndAlso dt.Rows(2)("BatchDesc") = "Fix Negatives-Loc: B02" AndAlso dt.Rows(2)("Lines") = "1002:0,1007:0", "one batch a location, negatives as 0")
+        Check(dt.Rows(1)("BatchDesc") = "Fix Negatives-Loc: A01" AndAlso dt.Rows(2)("BatchDesc") = "Fix Negatives-Loc: B02" AndAlso dt.Rows(1)("Lines") = "1002:0" AndAlso dt.Rows(2)("Lines") = "1007:0", "one batch a location with its own items, negatives as 0")
     End Sub
 
     Public Sub TestFailingLineRollsItsBatchBack()
