@@ -881,23 +881,25 @@ Public Class clsMelriVexSnapshot
     End Property
     ''' <summary>
     ''' Type 1 makes one batch per comma-separated entry in strLocs; any other type makes a single
-    ''' batch. Each per-location batch gets only the rows in mdtItemsDB of that location. The
-    ''' results of the create calls are not checked, so this returns True unless one of them
-    ''' throws. A rolled-back batch shows only in the log file.
+    ''' batch. Each per-location batch gets only the rows in mdtItemsDB of that location. A batch
+    ''' that is rolled back, or a create call that throws, makes this return False with strError
+    ''' set; the steps of a rolled-back batch are in the log file.
     ''' </summary>
     Public Function CreateInvBatches() As Boolean
+        Dim blnRtn As Boolean = True
         Try
             Select Case intBatchType
                 Case 1 'batch Per Loc
                     Dim array1 As String() = Me.strLocs.Split(Convert.ToChar(","))
                     Dim LocStr As String
                     For Each LocStr In array1
-                        CreateInvBatchByLoc(LocStr)
+                        If Not CreateInvBatchByLoc(LocStr) Then blnRtn = False
                     Next
                 Case Else
-                    CreateInvBatch()
+                    blnRtn = CreateInvBatch()
             End Select
-            Return True
+            If Not blnRtn Then Me.strError = "Problem creating inv batch. " & Me.strError
+            Return blnRtn
         Catch ex As System.Exception
             Me.strError = ex.Message
             Return False

@@ -59,5 +59,6 @@ Module SnapshotTests
         frm.cboBatchType.SelectedIndex = 0
         Click(frm.btnCreateSnaps)
         Check(Query("select (select count(*) from seltavo.InvBatch) + (select count(*) from seltavo.InvBatchDetail) + (select count(*) from seltavo.Object where ClsID = 39)").Rows(0)(0) = 0, "no batch, line or object row kept")
+        Check(gcolMessages.Count = 1 AndAlso gcolMessages(0).Contains("Problem creating inv batch") AndAlso frm.dgSnap.Rows.Count = 5, "Create says it failed and keeps the grid")
     End Sub
 End Module
