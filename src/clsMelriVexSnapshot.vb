@@ -1385,8 +1385,9 @@ Public Class clsMelriVexSnapshot
             strRtn &= " ,[Status]"
             strRtn &= " ,[ItemOID]"
             ' Only the quantity column of the item's standard sell unit is filled. The value added
-            ' below is SSQOH, which is already in that unit.
-            Select Case dr.Item("SSU")
+            ' below is SSQOH, which is already in that unit. An item with no sell unit, or one
+            ' outside 1 to 4, fills Unit1Qty; the items queries give it SSQOH 0.
+            Select Case Val(dr.Item("SSU").ToString)
                 Case 1
                     strRtn &= " ,[Unit1Qty]"
                 Case 2
@@ -1395,6 +1396,8 @@ Public Class clsMelriVexSnapshot
                     strRtn &= " ,[Unit3Qty]"
                 Case 4
                     strRtn &= " ,[Unit4Qty]"
+                Case Else
+                    strRtn &= " ,[Unit1Qty]"
             End Select
             strRtn &= " ,[InvTranReasonOID]"
             strRtn &= " ,[TaxStampOID])"

@@ -53,12 +53,17 @@ Module SnapshotTests
 
     Public Sub TestFailingLineRollsItsBatchBack()
         Dim frm As frmSLmain = NewMainForm()
-        Query("update seltavo.Item set StdSellUnit = 0 where objid = @p0", 1004)
+        Query("alter table seltavo.InvBatchDetail add Refused int check (ItemOID <> 1004)")
+        Query("update seltavo.Item set StdSellUnit = case objid when 1001 then 0 else null end where objid in (1001, 1003)")
         frm.cboSnap.SelectedIndex = 1
         ClickLocation(frm, "B02")
         frm.cboBatchType.SelectedIndex = 0
         Click(frm.btnCreateSnaps)
         Check(Query("select (select count(*) from seltavo.InvBatch) + (select count(*) from seltavo.InvBatchDetail) + (select count(*) from seltavo.Object where ClsID = 39)").Rows(0)(0) = 0, "no batch, line or object row kept")
         Check(gcolMessages.Count = 1 AndAlso gcolMessages(0).Contains("Problem creating inv batch") AndAlso frm.dgSnap.Rows.Count = 5, "Create says it failed and keeps the grid")
+        ClickLocation(frm, "B02")
+        ClickLocation(frm, "A01")
+        Click(frm.btnCreateSnaps)
+        Check(Query("select group_concat(ItemOID || ':' || coalesce(Unit1Qty, '-') || ':' || coalesce(Unit2Qty, '-'), ',') from seltavo.InvBatchDetail").Rows(0)(0) = "1001:0:-,1002:-:0,1003:0:-", "an item with sell unit 0 or none gets its line in Unit1Qty")
     End Sub
 End Module
