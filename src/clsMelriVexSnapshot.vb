@@ -814,7 +814,8 @@ Public Class clsMelriVexSnapshot
     End Function
     Private Function AddLocParams(ByVal pcmd As SqlCommand) As String
         Dim strNames As String = ""
-        If mstrLocs.Trim.Length = 0 Then Return strNames
+        ' No location gives IN (NULL), which matches no row; SQL Server refuses an empty IN list.
+        If mstrLocs.Trim.Length = 0 Then Return "NULL"
         Dim strParts As String() = mstrLocs.Split(Convert.ToChar(","))
         For intIdx As Integer = 0 To strParts.Length - 1
             Dim strLoc As String = strParts(intIdx).Trim
