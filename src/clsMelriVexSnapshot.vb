@@ -201,6 +201,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -479,6 +480,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -561,6 +563,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -711,6 +714,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -809,6 +813,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
