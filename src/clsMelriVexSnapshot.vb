@@ -201,6 +201,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -479,6 +480,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -561,6 +563,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -711,6 +714,7 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
@@ -809,12 +813,14 @@ Public Class clsMelriVexSnapshot
         Catch ex As System.Exception
             strError = ex.Message
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            sqlCN.Dispose()
             Return False
         End Try
     End Function
     Private Function AddLocParams(ByVal pcmd As SqlCommand) As String
         Dim strNames As String = ""
-        If mstrLocs.Trim.Length = 0 Then Return strNames
+        ' No location gives IN (NULL), which matches no row; SQL Server refuses an empty IN list.
+        If mstrLocs.Trim.Length = 0 Then Return "NULL"
         Dim strParts As String() = mstrLocs.Split(Convert.ToChar(","))
         For intIdx As Integer = 0 To strParts.Length - 1
             Dim strLoc As String = strParts(intIdx).Trim
@@ -881,23 +887,25 @@ Public Class clsMelriVexSnapshot
     End Property
     ''' <summary>
     ''' Type 1 makes one batch per comma-separated entry in strLocs; any other type makes a single
-    ''' batch. Each per-location batch gets every row now in mdtItemsDB, not only the rows of that
-    ''' location. The results of the create calls are not checked, so this returns True unless one
-    ''' of them throws. A rolled-back batch shows only in the log file.
+    ''' batch. Each per-location batch gets only the rows in mdtItemsDB of that location. A batch
+    ''' that is rolled back, or a create call that throws, makes this return False with strError
+    ''' set; the steps of a rolled-back batch are in the log file.
     ''' </summary>
     Public Function CreateInvBatches() As Boolean
+        Dim blnRtn As Boolean = True
         Try
             Select Case intBatchType
                 Case 1 'batch Per Loc
                     Dim array1 As String() = Me.strLocs.Split(Convert.ToChar(","))
                     Dim LocStr As String
                     For Each LocStr In array1
-                        CreateInvBatchByLoc(LocStr)
+                        If Not CreateInvBatchByLoc(LocStr) Then blnRtn = False
                     Next
                 Case Else
-                    CreateInvBatch()
+                    blnRtn = CreateInvBatch()
             End Select
-            Return True
+            If Not blnRtn Then Me.strError = "Problem creating inv batch. " & Me.strError
+            Return blnRtn
         Catch ex As System.Exception
             Me.strError = ex.Message
             Return False
@@ -1064,8 +1072,9 @@ Public Class clsMelriVexSnapshot
         End Try
     End Function
     ''' <summary>
-    ''' Same steps and transaction as CreateInvBatch. pstrLoc is used only for the batch
-    ''' description, not to pick detail rows.
+    ''' Same steps and transaction as CreateInvBatch. pstrLoc, one quoted entry of strLocs, names
+    ''' the batch and picks its detail rows: only the rows whose SlotLoc is that location, in
+    ''' lines numbered from 1.
     ''' </summary>
     Public Function CreateInvBatchByLoc(ByVal pstrLoc As String) As Boolean
         Dim sqlCBBatch As New SqlCommand
@@ -1169,7 +1178,8 @@ Public Class clsMelriVexSnapshot
                 Dim intRow As Integer
                 For intRow = 0 To mdtItemsDB.Rows.Count - 1
                     row = mdtItemsDB.Rows(intRow)
-                    intLine = intRow + 1
+                    If String.Compare(row.Item("SlotLoc").ToString.Trim, pstrLoc.Trim.Trim(Convert.ToChar("'")).Trim, True) <> 0 Then Continue For
+                    intLine = intLine + 1
                     strSQL = sqlCreateInvBatchDetail(row, intObjID, intLine)
                     sqlCBBatchline = New SqlCommand(strSQL, sqlCNFacil)
                     sqlCBBatchline.Transaction = sqlTXN
@@ -1381,8 +1391,9 @@ Public Class clsMelriVexSnapshot
             strRtn &= " ,[Status]"
             strRtn &= " ,[ItemOID]"
             ' Only the quantity column of the item's standard sell unit is filled. The value added
-            ' below is SSQOH, which is already in that unit.
-            Select Case dr.Item("SSU")
+            ' below is SSQOH, which is already in that unit. An item with no sell unit, or one
+            ' outside 1 to 4, fills Unit1Qty; the items queries give it SSQOH 0.
+            Select Case Val(dr.Item("SSU").ToString)
                 Case 1
                     strRtn &= " ,[Unit1Qty]"
                 Case 2
@@ -1391,6 +1402,8 @@ Public Class clsMelriVexSnapshot
                     strRtn &= " ,[Unit3Qty]"
                 Case 4
                     strRtn &= " ,[Unit4Qty]"
+                Case Else
+                    strRtn &= " ,[Unit1Qty]"
             End Select
             strRtn &= " ,[InvTranReasonOID]"
             strRtn &= " ,[TaxStampOID])"

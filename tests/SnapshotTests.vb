@@ -48,16 +48,22 @@ Module SnapshotTests
             "(select group_concat(D.ItemOID || ':' || D.Unit2Qty, ',') from seltavo.InvBatchDetail D where D.BatchOID = B.ObjID) as Lines from seltavo.InvBatch B order by B.ObjID")
         Check(dt.Rows.Count = 3 AndAlso dt.Rows.Cast(Of DataRow).All(Function(r) r("BatchID") = r("ObjID") AndAlso r("Objs") = 1), "three batches renumbered, each with its Object row")
         Check(dt.Rows(0)("BatchDesc") = "Fix Negatives-A01,B02" AndAlso dt.Rows(0)("Lines") = "1002:999,1007:999", "one batch for all, negatives as 999")
-        Check(dt.Rows(1)("BatchDesc") = "Fix Negatives-Loc: A01" AndAlso dt.Rows(2)("BatchDesc") = "Fix Negatives-Loc: B02" AndAlso dt.Rows(2)("Lines") = "1002:0,1007:0", "one batch a location, negatives as 0")
+        Check(dt.Rows(1)("BatchDesc") = "Fix Negatives-Loc: A01" AndAlso dt.Rows(2)("BatchDesc") = "Fix Negatives-Loc: B02" AndAlso dt.Rows(1)("Lines") = "1002:0" AndAlso dt.Rows(2)("Lines") = "1007:0", "one batch a location with its own items, negatives as 0")
     End Sub
 
     Public Sub TestFailingLineRollsItsBatchBack()
         Dim frm As frmSLmain = NewMainForm()
-        Query("update seltavo.Item set StdSellUnit = 0 where objid = @p0", 1004)
+        Query("alter table seltavo.InvBatchDetail add Refused int check (ItemOID <> 1004)")
+        Query("update seltavo.Item set StdSellUnit = case objid when 1001 then 0 else null end where objid in (1001, 1003)")
         frm.cboSnap.SelectedIndex = 1
         ClickLocation(frm, "B02")
         frm.cboBatchType.SelectedIndex = 0
         Click(frm.btnCreateSnaps)
         Check(Query("select (select count(*) from seltavo.InvBatch) + (select count(*) from seltavo.InvBatchDetail) + (select count(*) from seltavo.Object where ClsID = 39)").Rows(0)(0) = 0, "no batch, line or object row kept")
+        Check(gcolMessages.Count = 1 AndAlso gcolMessages(0).Contains("Problem creating inv batch") AndAlso frm.dgSnap.Rows.Count = 5, "Create says it failed and keeps the grid")
+        ClickLocation(frm, "B02")
+        ClickLocation(frm, "A01")
+        Click(frm.btnCreateSnaps)
+        Check(Query("select group_concat(ItemOID || ':' || coalesce(Unit1Qty, '-') || ':' || coalesce(Unit2Qty, '-'), ',') from seltavo.InvBatchDetail").Rows(0)(0) = "1001:0:-,1002:-:0,1003:0:-", "an item with sell unit 0 or none gets its line in Unit1Qty")
     End Sub
 End Module
