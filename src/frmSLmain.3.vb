@@ -402,8 +402,8 @@ Partial Public Class frmSLmain
 
     Public Function Import() As Boolean
         Try
-            OpenExcelFile()
-            LoadDatatableFromExcel()
+            If Not OpenExcelFile() Then Throw New Exception(mstrError)
+            If Not LoadDatatableFromExcel() Then Throw New Exception(mstrError)
             Return True
         Catch ex As Exception
             MsgBox("Error: " & ex.Message)
@@ -430,11 +430,10 @@ Partial Public Class frmSLmain
 
             mclsExcel.strPathFile = objSettings.strImportPathFile
             If Not mclsExcel.OpenSpreadsheet Then
-                MsgBox(mclsExcel.strError)
+                Throw New Exception(mclsExcel.strError)
             End If
-            ' The column maximum starts from the item ID column of the last import, and the header
-            ' scan can only raise it.
-            mintImportColMax = mintItemOIDCol
+            ' The column maximum starts from 0 on each import, so the header scan alone sets it.
+            mintImportColMax = 0
             OpenExcelFile = True
 
         Catch ex As Exception
@@ -473,7 +472,8 @@ Partial Public Class frmSLmain
                 mobjItem = New clsSLItem
                 ' Row 1 is the header row and data starts at row 2. Headers are read left to
                 ' right, at most 20 of them, up to the first blank cell, so any column after a gap
-                ' is never mapped.
+                ' is never mapped. They also end at the ItemOID header of an earlier import, so its
+                ' result columns are written in place again.
                 If pintRow = 1 Then
                     For pintCol = 1 To 20
                         Try
@@ -482,7 +482,7 @@ Partial Public Class frmSLmain
                         End Try
                         If pstrMessage Is Nothing Then
                             Exit For
-                        ElseIf pstrMessage.Trim.Length = 0 Then
+                        ElseIf pstrMessage.Trim.Length = 0 OrElse pstrMessage = "ItemOID" Then
                             Exit For
                         Else
                             If pintCol > mintImportColMax Then mintImportColMax = pintCol
@@ -515,6 +515,8 @@ Partial Public Class frmSLmain
                     pstrScancode = mclsExcel.getWSValue(mintSheetID, pintRow.ToString, mintScancodeCol)
                     pstrItemNum = mclsExcel.getWSValue(mintSheetID, pintRow.ToString, mintItemNumCol)
                     pstrItem = mclsExcel.getWSValue(mintSheetID, pintRow.ToString, mintItemCol)
+                    ' The first row with no scancode, item number or item name ends the data.
+                    If (pstrScancode & pstrItemNum & pstrItem).Trim.Length = 0 Then Exit For
                     ' Val turns text with no leading number into 0. The result is rounded into an
                     ' Integer, so "12.7" becomes 13.
                     pintQOH = Val(mclsExcel.getWSValue(mintSheetID, pintRow.ToString, mintQOHCol))
@@ -530,12 +532,12 @@ Partial Public Class frmSLmain
                         pstrLog = "Not Found"
                         ' Matching tries four ways in a fixed order and the first hit wins: item
                         ' number, numeric scancode, exact item name, then the scancode text as a
-                        ' manufacturer part number. A non-numeric item number makes CLng throw,
-                        ' and the outer Catch then ends the whole import at that row.
-                        If mintItemNumCol > 0 AndAlso mobjItem.FindExactMatchItemNum(CLng(pstrItemNum)) Then
+                        ' manufacturer part number. An item number that is not a number, or a
+                        ' missing scancode, skips that way.
+                        If mintItemNumCol > 0 AndAlso IsNumeric(pstrItemNum) AndAlso mobjItem.FindExactMatchItemNum(CLng(pstrItemNum)) Then
                             plngItemOID = mobjItem.lngObjID
                             pstrLog = "Found: by Item Num"
-                        ElseIf Val(pstrScancode.Trim) > 0 AndAlso mobjItem.FindExactMatchScancode(pstrScancode) Then
+                        ElseIf Val(If(pstrScancode, "").Trim) > 0 AndAlso mobjItem.FindExactMatchScancode(pstrScancode) Then
                             plngItemOID = mobjItem.lngObjID
                             pstrLog = "Found: by Scancode"
                         ElseIf mobjItem.FindExactMatchItem(pstrItem) Then
@@ -568,7 +570,7 @@ Partial Public Class frmSLmain
                         ' If adding to the batch fails, the error text is added to the Log cell,
                         ' but the item ID and number are already written.
                         If Not mobjInventory.AddToImportBatchTable(mobjItem, pstrScancode, pintQOH, pcurNC, pcurLP, pstrLog) Then
-                            pstrLog &= " ERROR: " & mstrError
+                            pstrLog &= " ERROR: " & mobjInventory.strError
                         End If
                         mclsExcel.WSValueCR(mintItemOIDCol + 2, pintRow, pstrLog)
 
@@ -580,12 +582,12 @@ NextRow:
                 mclsExcel.WSValueCR(mintItemOIDCol + 3, 1, pintRow.ToString)
             Next
             mclsExcel.WSValueCR(mintItemOIDCol + 3, 1, "")
-            dgNewItems.DataSource = mdtNewItems
+            ' Mono's grid takes no columns that its bound table gains later, so the table's view is
+            ' bound once they exist.
+            dgNewItems.DataSource = mdtNewItems.DefaultView
             LoadDatatableFromExcel = True
         Catch ex As Exception
             mstrError = ex.Message
-            ' Every import ends here, at the first empty row. Mono's grid takes no columns that its
-            ' bound table gains later, so the table's view is bound once they exist.
             dgNewItems.DataSource = mdtNewItems.DefaultView
             mclsExcel.WSValueCR(mintItemOIDCol + 3, 1, "")
             LoadDatatableFromExcel = False

@@ -32,12 +32,16 @@ Module ImportTests
     End Function
 
     ''' <summary>
-    ''' A cell of the workbook the form's clsSLExcel has open (the WithEvents field mapp is _mapp).
+    ''' The sheet of the workbook the form's clsSLExcel has open (the WithEvents field mapp is _mapp).
     ''' </summary>
-    Private Function Cell(ByVal frm As frmSLmain, ByVal strCell As String) As String
+    Private Function Sheet(ByVal frm As frmSLmain) As Excel.Worksheet
         Dim objExcel As Object = GetType(frmSLmain).GetField("mclsExcel", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
         Dim app As Excel.Application = GetType(clsSLExcel).GetField("_mapp", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objExcel)
-        Return CStr(app.ActiveWorkbook.ActiveSheet.Range(strCell).Value)
+        Return app.ActiveWorkbook.ActiveSheet
+    End Function
+
+    Private Function Cell(ByVal frm As frmSLmain, ByVal strCell As String) As String
+        Return CStr(Sheet(frm).Range(strCell).Value)
     End Function
 
     Public Sub TestImportMatchesRowsAndWritesTheSheet()
@@ -47,8 +51,19 @@ Module ImportTests
         Check(Column(frm.dgImport, "Message") = "Found: by Item Num,Found: by Scancode,Found: by Item Name,Found: by MnfrPartNum", "each row matched its own way")
         Check(Column(frm.dgImport, "Update") = "True,False,False,False", "Update set where cost or price differs")
         Check(Column(frm.dgNewItems, "Item") = "Choco Joy Mint Bar,Choco Joy Caramel Bar" AndAlso Column(frm.dgNewItems, "QOH") = "0,6", "unknown rows in dgNewItems, negatives as 0")
-        Check(Cell(frm, "H1") & Cell(frm, "I1") & Cell(frm, "J1") & "|" & Cell(frm, "K1") = "ItemOIDItemNumLog|", "result headers written, progress cell cleared")
-        Check(Cell(frm, "H2") & "," & Cell(frm, "I3") & "," & Cell(frm, "J4") & "," & Cell(frm, "H6") = "1001,10002,Found: by Item Name,", "ItemOID, ItemNum and Log written for matched rows only")
+        Check(Cell(frm, "G1") & Cell(frm, "H1") & Cell(frm, "I1") & "|" & Cell(frm, "J1") = "ItemOIDItemNumLog|", "result headers written after the last header, progress cell cleared")
+        Check(Cell(frm, "G2") & "," & Cell(frm, "H3") & "," & Cell(frm, "I4") & "," & Cell(frm, "G6") = "1001,10002,Found: by Item Name,", "ItemOID, ItemNum and Log written for matched rows only")
+        ' Load again on the sheet, now holding the results, a row whose item number is text and a
+        ' row with no scancode: the results stay in their columns and only the new rows are matched.
+        For Each objCell In {"A8:Fizzy Orange 2L", "B8:012345100099", "C8:2", "D8:n/a", "A9:Sour Drops", "C9:4"}
+            Sheet(frm).Range(objCell.Split(":")(0)).Value = objCell.Split(":")(1)
+        Next
+        Click(frm.btnImport)
+        Check(Column(frm.dgImport, "ItemOID") = "1003" AndAlso Column(frm.dgNewItems, "Item") = "Choco Joy Mint Bar,Choco Joy Caramel Bar,Sour Drops", "the rows below a text item number or a missing scancode read")
+        Check(Cell(frm, "G1") & Cell(frm, "I1") & "|" & Cell(frm, "J1") & "|" & Cell(frm, "G2") & "," & Cell(frm, "G8") = "ItemOIDLog||1001,1003", "results written in the same columns again")
+        ' A file that does not open fails the import with its error.
+        frm.cboExcelFiles.Text = "Missing.xlsx"
+        Check(Not frm.Import() AndAlso gcolMessages.Last.Contains("Missing.xlsx"), "a file that does not open fails the import")
     End Sub
 
     Public Sub TestCreateQOHBatch()
