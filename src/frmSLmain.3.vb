@@ -335,16 +335,21 @@ Partial Public Class frmSLmain
     End Sub
 
     Private Sub btnRefreshLog_Click(sender As Object, e As System.EventArgs) Handles btnRefreshLog.Click
-        rtbLog.Text = ""
-        rtbLog.Text &= mobjInvSnapshot.strLog
-        rtbLog.Text &= "************************** Category Log " & vbCrLf
-        rtbLog.Text &= "************************** Class Log " & vbCrLf
-        rtbLog.Text &= "************************** Manufacturer Log " & vbCrLf
-        rtbLog.Text &= mobjManufacturer.strLog
-        rtbLog.Text &= "************************** Brand Log " & vbCrLf
-        ' This needs a brand to have been loaded or created, because mobjBrand is read with no
-        ' check.
-        rtbLog.Text &= mobjBrand.strLog
+        Try
+            rtbLog.Text = ""
+            rtbLog.Text &= mobjInvSnapshot.strLog
+            rtbLog.Text &= "************************** Category Log " & vbCrLf
+            rtbLog.Text &= "************************** Class Log " & vbCrLf
+            rtbLog.Text &= "************************** Manufacturer Log " & vbCrLf
+            rtbLog.Text &= mobjManufacturer.strLog
+            rtbLog.Text &= "************************** Brand Log " & vbCrLf
+            ' With no brand loaded or created yet, mobjBrand is Nothing and the error is shown.
+            rtbLog.Text &= mobjBrand.strLog
+        Catch ex As Exception
+            mstrError = ex.Message
+            rtbLog.Text &= "*** btnRefreshLog_Click: " & mstrError & "." & vbCrLf
+            MsgBox(mstrError)
+        End Try
     End Sub
 
     Private Sub btnClearLog_Click(sender As Object, e As System.EventArgs) Handles btnClearLog.Click
@@ -356,11 +361,17 @@ Partial Public Class frmSLmain
     End Sub
 
     Private Sub btnMnfrSimilar_Click(sender As Object, e As System.EventArgs) Handles btnMnfrSimilar.Click
-        Dim frmSimItems As New frmSLSimilarItems
-        frmSimItems.mobjBrand = mobjBrand
-        ' The brand name needs at least 3 characters. A shorter name makes Substring throw, and
-        ' there is no handler here.
-        frmSimItems.LoadSearchScreen("Brand", "Like", mobjBrand.strBrand.Substring(0, 3).ToString)
+        Try
+            Dim frmSimItems As New frmSLSimilarItems
+            frmSimItems.mobjBrand = mobjBrand
+            ' The search takes the brand name's first 3 characters, or the whole name when it is
+            ' shorter. With no brand loaded or created yet, the error is shown.
+            frmSimItems.LoadSearchScreen("Brand", "Like", Strings.Left(mobjBrand.strBrand, 3))
+        Catch ex As Exception
+            mstrError = ex.Message
+            rtbLog.Text &= "*** btnMnfrSimilar_Click: " & mstrError & "." & vbCrLf
+            MsgBox(mstrError)
+        End Try
     End Sub
 
 #Region " Tab 2 Inv Import"

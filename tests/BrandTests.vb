@@ -59,6 +59,15 @@ Module BrandTests
         CreateBrand(frm, "Chocolate Club")
         Click(frm.btnMnfrSimilar)
         Check(gcolDialogs.Count = 2 AndAlso CType(gcolDialogs(1), frmSLSimilarItems).dgItems.Rows.Count = 3, "the new brand's similar items")
+        ' A name shorter than 3 letters searches by the whole name.
+        CreateBrand(frm, "Ch")
+        Click(frm.btnMnfrSimilar)
+        Check(gcolDialogs.Count = 3 AndAlso CType(gcolDialogs(2), frmSLSimilarItems).dgItems.Rows.Count = 3, "the short-named brand's similar items")
+        ' With no brand loaded (the first manufacturer has none), the error is shown.
+        CloseForms()
+        frm = NewMainForm("delete from seltavo.Brand where ManufacturerOID = 301")
+        Click(frm.btnMnfrSimilar)
+        Check(gcolDialogs.Count = 0 AndAlso gcolMessages.Count = 1, "no brand: the error shown")
     End Sub
 
     Public Sub TestLogAndClose()
@@ -72,7 +81,10 @@ Module BrandTests
         Check(frm.rtbLog.Text = "", "Clear Log empties the log")
         Click(frm.OK_Button)
         Check(frm.IsDisposed, "OK closes the window")
-        frm = NewMainForm()
+        ' With no brand loaded (the first manufacturer has none), the other logs show with the error.
+        frm = NewMainForm("delete from seltavo.Brand where ManufacturerOID = 301")
+        Click(frm.btnRefreshLog)
+        Check(frm.rtbLog.Text.Contains("Brand Log") AndAlso gcolMessages.Count = 1, "no brand: the logs and the error shown")
         Click(frm.Cancel_Button)
         Check(frm.IsDisposed, "Cancel closes the window")
     End Sub

@@ -63,10 +63,12 @@ Module Harness
     End Sub
 
     ''' <summary>
-    ''' A fresh database, then the main form as My.Application creates it, shown so that Load runs.
+    ''' A fresh database (with strSQL run on it), then the main form as My.Application creates it,
+    ''' shown so that Load runs.
     ''' </summary>
-    Public Function NewMainForm() As frmSLmain
+    Public Function NewMainForm(Optional ByVal strSQL As String = "") As frmSLmain
         UseNewDatabase()
+        If strSQL <> "" Then Query(strSQL)
         gcolMessages.Clear()
         gcolDialogs.Clear()
         Dim objApp As New Global.MelriVex.My.MyApplication
