@@ -391,11 +391,13 @@ Partial Public Class frmSLmain
             ' attempt to create item
             If mobjInventory.CreateNewItem(mlngClassOID, mlngItemNum, mstrItemName, mstrScancode, mcurNC, mcurLP) Then
                 dgNewItems.Rows(mintRow).Cells("LineMessage").Value = "added item & scancode"
-                ' Cleared on success so the created row's values are not sent again.
+                ' Cleared on success, and the button stays off until another row is clicked, so the
+                ' created row's values are not sent again and no empty item is created.
                 mstrItemName = ""
                 mstrScancode = ""
                 mcurNC = 999
                 mcurLP = 999
+                btnCreateItem.Enabled = False
             Else
                 dgNewItems.Rows(mintRow).Cells("LineMessage").Value = "*** failed to add item!" & mobjInventory.strError
             End If

@@ -86,6 +86,7 @@ Module ImportTests
         CellClick(frm.dgNewItems, 1)
         Click(frm.btnCreateItem)
         Check(Column(frm.dgNewItems, "LineMessage") = ",added item & scancode", "Create Item on the clicked row")
+        Check(Not frm.btnCreateItem.Enabled, "Create Item off until another row is clicked")
         Dim dt As DataTable = Query("select I.objid, I.NetCost, I.ListPrice, S.Scancode from seltavo.Item I join seltavo.Scancode S on S.ItemOID = I.objid where I.Name = 'Choco Joy Caramel Bar' and I.ClassOID = 203 and I.CategoryOID = 102")
         Check(dt.Rows.Count = 1 AndAlso dt.Rows(0)("NetCost") = 10.75D AndAlso dt.Rows(0)("Scancode") = "023456100098", "the item with its scancode in the picked class, cost from the price")
         Click(frm.btnCreateItems)
