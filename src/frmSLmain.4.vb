@@ -23,9 +23,8 @@ Partial Public Class frmSLmain
                 mstrFileName = gclsSLSettings.strReportsPath & "\DOQuickReport.xls"
             End If
 
-            ' ExportToExcel catches its own errors into mstrError, so this returns True unless an
-            ' exception escapes it.
-            ExportToExcel()
+            ' ExportToExcel catches its own errors into mstrError, and its failure is shown here.
+            If Not ExportToExcel() Then Throw New Exception(mstrError)
 
             Export = True
 
@@ -84,7 +83,7 @@ Partial Public Class frmSLmain
 
         Try
 
-            UpdateTab(1, enumTabs.inteData, mstrTabName(enumTabs.inteData))
+            If Not UpdateTab(1, enumTabs.inteData, mstrTabName(enumTabs.inteData)) Then Throw New Exception(mstrError)
 
             UpdateSpreadsheet = True
 
@@ -293,7 +292,7 @@ Partial Public Class frmSLmain
             End If
 
         Catch ex As Exception
-
+            cboClass.DataSource = New DataTable
         End Try
     End Sub
 
@@ -432,6 +431,7 @@ Partial Public Class frmSLmain
                 ' continue.
                 Try
                     strItem = dgNewItems.Rows(intRow).Cells("Item").Value.trim
+                    If strItem.Length = 0 Then Throw New Exception("empty")
                 Catch ex As Exception
                     dgNewItems.Rows(intRow).Cells("LineMessage").Value = "Invalid Item Name: " & ex.Message
                     Continue For
@@ -474,6 +474,7 @@ Partial Public Class frmSLmain
             lngItemNum = 999
             Try
                 strScancode = prow.Cells("Scancode").Value.trim
+                If strScancode.Length = 0 Then Throw New Exception("empty")
             Catch ex As Exception
                 strScancode = ""
                 Throw New Exception("invalid scancode")
