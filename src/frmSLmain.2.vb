@@ -321,16 +321,19 @@ Partial Public Class frmSLmain
         Try
             Me.grpItems.Text = "Items in Class: " & "Not Selected"
             Me.grpItems.Enabled = False
+            Me.dgItems.DataSource = New DataTable
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub DisplayClassDetails(ByVal pblnEdit As Boolean)
-        ' If any line below throws, the remaining fields keep the previous class's values, because
-        ' the Catch does nothing.
+        ' If any line below throws, the remaining fields keep the previous class's values, and the
+        ' error goes to the log.
         Try
             ' Populates the Classes and Items groups with details for the relevant Class.
             grpItems.Text = "Items in Class: " & mobjClass.strName
+            ' The group may have been disabled by ResetClassDetails after an earlier class failed.
+            grpItems.Enabled = True
             Me.lblClassOID.Text = "ID: " & mobjClass.lngObjID
             Me.txtClsNum.Text = mobjClass.lngNum
             Me.txtClsName.Text = mobjClass.strName
@@ -358,7 +361,8 @@ Partial Public Class frmSLmain
             Me.dgItems.Columns("objid").Visible = False
             Me.dgItems.Columns("num").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
         Catch ex As Exception
-            'do nothing
+            mstrError = ex.Message
+            Me.rtbLog.Text = Me.rtbLog.Text & "*** DisplayClassDetails: " & mstrError & "." & vbCrLf
         End Try
     End Sub
 #End Region
@@ -580,7 +584,7 @@ Partial Public Class frmSLmain
         '---------------------------------------------------------------------------------
         Try
             Me.grpMnfrBrand.Text = "Brands"
-            Me.grpMnfrBrand.Text = "Items"
+            Me.grpMnfrItems.Text = "Items"
             Me.dgBrands.DataSource = New DataTable
             Me.dgMnfrItems.DataSource = New DataTable
         Catch ex As Exception

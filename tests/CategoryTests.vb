@@ -21,6 +21,11 @@ Module CategoryTests
         Check(frm.txtClsName.Text = "Soda 12oz Cans" AndAlso frm.txtU2UM.Text = "CS" AndAlso frm.txtU2QM.Text = "24" AndAlso frm.txtPSize.Text = "12", "class units and size")
         Check(Val(frm.txtNC.Text) = 8.4 AndAlso Val(frm.txtLP.Text) = 10.99 AndAlso CLng(frm.cboMnfr.SelectedValue) = 301, "class cost, price and manufacturer")
         Check(Column(frm.dgItems, "Name") = "Fizz Cola 12oz,Fizz Lemon 12oz", "the class's non-deleted items")
+        ' A class that fails to load, then one that loads: the items group is enabled again.
+        Query("delete from seltavo.Object where ObjID = 202")
+        CellClick(frm.dgClasses, 1)
+        CellClick(frm.dgClasses, 0)
+        Check(frm.grpItems.Enabled AndAlso frm.grpItems.Text = "Items in Class: Soda 12oz Cans", "the items group enabled for the class that loads")
     End Sub
 
     Public Sub TestEditCategory()
