@@ -405,7 +405,10 @@ Public Class clsSLBrand
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & excConnect.Message)
         Catch excConnect As Exception
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & excConnect.Message)
+            mstrError = excConnect.Message
         End Try
+        ' A connection that did not open cannot start the transaction, so the brand is not made.
+        If cnLocal.State <> ConnectionState.Open Then Return False
         tran = cnLocal.BeginTransaction()
 
         mstrError = ""

@@ -178,7 +178,10 @@ Public Class clsSLInventory
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & exInv.Message)
         Catch ex As Exception
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & ex.Message)
+            mstrError = ex.Message
         End Try
+        ' A connection that did not open cannot start the transaction, so the batch ends here.
+        If cnn.State <> ConnectionState.Open Then Return False
 
         'Start Transaction 
         trn = cnn.BeginTransaction

@@ -34,6 +34,9 @@ Module BrandTests
         Dim lngID As Long = CreateBrand(frm, "Sweetie")
         Check(Query("select * from seltavo.Brand B join seltavo.Object O on O.ObjID = B.ObjID and O.ClsID = 57 where B.ObjID = @p0 and B.ManufacturerOID = 302", lngID).Rows.Count = 1, "Brand row of manufacturer 302 with its Object row of class 57")
         Check(gcolMessages.Last.Contains("Brand created") AndAlso gcolMessages.Last.Contains(lngID.ToString), "the created message")
+        frm.txtNewBrand.Text = "Sweetie Two"
+        Unreachable(Sub() Click(frm.btnNewBrand))
+        Check(gcolMessages.Last.Contains("Create Error: ") AndAlso Query("select * from seltavo.Brand where Name = 'Sweetie Two'").Rows.Count = 0, "an unreachable server gives the create error")
     End Sub
 
     Public Sub TestClickAssignsItemToBrand()

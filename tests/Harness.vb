@@ -132,6 +132,19 @@ Module Harness
     End Sub
 
     ''' <summary>
+    ''' Runs a step with the program's server setting on a port where no server listens.
+    ''' </summary>
+    Public Sub Unreachable(ByVal subStep As Action)
+        Dim strServer As String = gclsSLSettings.strDBServerName
+        gclsSLSettings.strDBServerName = "127.0.0.1,1"
+        Try
+            subStep()
+        Finally
+            gclsSLSettings.strDBServerName = strServer
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Closes each message box and dialog the program opens, keeping its text or the form.
     ''' </summary>
     Private Sub mtmrClose_Tick(sender As Object, e As EventArgs) Handles mtmrClose.Tick
