@@ -516,7 +516,7 @@ Public Class clsSLInventory
             ' Single quotes are doubled so a name such as O'Brien stays inside its SQL string
             ' literal.
             pstrItemName = pstrItemName.Replace("'", "''")
-            strSQL = "execute seltavo.sp_slcreateitem " & plngClassOID.ToString & "," & plngItemNum.ToString & ", '" & pstrItemName & "', '" & pstrScancode.Replace("'", "''") & "', " & pcurNC.ToString & "," & pcurLP.ToString & ""
+            strSQL = "execute seltavo.sp_slcreateitem " & plngClassOID.ToString & "," & plngItemNum.ToString & ", '" & pstrItemName & "', '" & pstrScancode.Replace("'", "''") & "', " & pcurNC.ToString(Globalization.CultureInfo.InvariantCulture) & "," & pcurLP.ToString(Globalization.CultureInfo.InvariantCulture) & ""
             obj = New SqlClient.SqlCommand(strSQL, cnn)
             ' Success means only that no exception was thrown. The value returned by the procedure
             ' is not checked, and no transaction is used.
@@ -561,7 +561,7 @@ Public Class clsSLInventory
         mstrError = ""
 
         Try
-            strSQL = "execute seltavo.sp_slUpdateItemNCLP " & plngClassOID.ToString & "," & plngItemOID.ToString & ", " & pcurNC.ToString & "," & pcurLP.ToString & ""
+            strSQL = "execute seltavo.sp_slUpdateItemNCLP " & plngClassOID.ToString & "," & plngItemOID.ToString & ", " & pcurNC.ToString(Globalization.CultureInfo.InvariantCulture) & "," & pcurLP.ToString(Globalization.CultureInfo.InvariantCulture) & ""
             obj = New SqlClient.SqlCommand(strSQL, cnn)
             ' As in CreateNewItem, success means only that the procedure ran without an exception.
             intOBJF = obj.ExecuteScalar()

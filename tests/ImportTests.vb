@@ -1,5 +1,7 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Reflection
+Imports System.Threading
 Imports Excel = Microsoft.Office.Interop.Excel
 
 ''' <summary>
@@ -38,6 +40,19 @@ Module ImportTests
         Dim objExcel As Object = GetType(frmSLmain).GetField("mclsExcel", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
         Dim app As Excel.Application = GetType(clsSLExcel).GetField("_mapp", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objExcel)
         Return CStr(app.ActiveWorkbook.ActiveSheet.Range(strCell).Value)
+    End Function
+
+    ''' <summary>
+    ''' Runs a step under Swedish regional settings, whose decimal separator is a comma.
+    ''' </summary>
+    Private Function CommaDecimal(ByVal fnStep As Func(Of Boolean)) As Boolean
+        Dim objCulture As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("sv-SE")
+        Try
+            Return fnStep()
+        Finally
+            Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
     End Function
 
     Public Sub TestImportMatchesRowsAndWritesTheSheet()
@@ -80,6 +95,9 @@ Module ImportTests
         Click(frm.btnCreateItems)
         Check(Column(frm.dgNewItems, "LineMessage") = "added item & scancode,added item & scancode", "Create Items for every row")
         Check(Query("select count(*) from seltavo.Item where ClassOID = 203 and Name like 'Choco Joy %' and objid > 1012").Rows(0)(0) = 3, "three items stored in the class")
+        Check(CommaDecimal(Function() New clsSLInventory().CreateNewItem(203, 999, "Choco Joy Toffee Bar", "023456100097", 8.1, 10.5)), "an item created under comma-decimal settings")
+        dt = Query("select NetCost, ListPrice from seltavo.Item where Name = 'Choco Joy Toffee Bar'")
+        Check(dt.Rows.Count = 1 AndAlso dt.Rows(0)("NetCost") = 8.1D AndAlso dt.Rows(0)("ListPrice") = 10.5D, "its cost and price with their decimals")
     End Sub
 
     Public Sub TestUpdateCostAndPrice()
@@ -89,6 +107,9 @@ Module ImportTests
         Check(Column(frm.dgImport, "Message") = "Updated,Found: by Scancode,Updated,Found: by MnfrPartNum", "Message says Updated on the set rows")
         Dim dt As DataTable = Query("select objid, NetCost, ListPrice from seltavo.Item where objid in (1001, 1004) order by objid")
         Check(dt.Rows(0)("ListPrice") = 11.49D AndAlso dt.Rows(1)("NetCost") = 1.05D AndAlso dt.Rows(1)("ListPrice") = 1.69D, "cost and price stored")
+        Check(CommaDecimal(Function() New clsSLInventory().UpdateItemNCLP(202, 1004, 1.15, 1.79)), "an update under comma-decimal settings")
+        dt = Query("select NetCost, ListPrice from seltavo.Item where objid = 1004")
+        Check(dt.Rows(0)("NetCost") = 1.15D AndAlso dt.Rows(0)("ListPrice") = 1.79D, "its cost and price with their decimals")
     End Sub
 
     Public Sub TestExportAfterImport()
