@@ -275,9 +275,9 @@ Public Class clsSLBrand
                 Do While pdr.Read()
                     lngCount += 1
                     mlngObjid = pdr("BrandOID")
-                    ' Fill sets strBrand, not strName. Save and CreateNew write strName, so a name
-                    ' to be saved must be put in strName.
+                    ' The name goes to strName as well, because Save writes strName back.
                     mstrBrand = pdr("Brand")
+                    mstrName = pdr("Brand")
                     mlngMnfrOID = pdr("MnfrOID")
                     mstrBrandID = pdr("BrandID")
                     mstrLegalName = pdr("LegalName")
@@ -344,9 +344,9 @@ Public Class clsSLBrand
             ' An objid of zero or less means the brand has not been created yet, so it is
             ' inserted. Any positive objid updates the existing row.
             If lngObjID <= 0 Then
-                strSQL = " Insert into seltavo.Brand (name, mnfrOID) values (@Name, " & mlngMnfrOID.ToString & ")  "
+                strSQL = " Insert into seltavo.Brand (name, ManufacturerOID) values (@Name, " & mlngMnfrOID.ToString & ") SELECT @@IDENTITY "
             Else
-                strSQL = " Update seltavo.Brand Set MnfrOID = " & mlngMnfrOID.ToString & ", name = @Name "
+                strSQL = " Update seltavo.Brand Set ManufacturerOID = " & mlngMnfrOID.ToString & ", name = @Name "
                 strSQL &= " where objid = " & lngObjID
             End If
 
@@ -354,6 +354,12 @@ Public Class clsSLBrand
             ' If(…, "") sends an empty string for a Nothing name, so the parameter is never left
             ' without a value.
             cmdLocal.Parameters.AddWithValue("@Name", If(mstrName, ""))
+            ' A new brand keeps its identity as its objid and gets the seltavo.object row of class
+            ' 57 that Load joins on, so the next Save updates it.
+            If lngObjID <= 0 Then
+                mlngObjid = cmdLocal.ExecuteScalar
+                cmdLocal = New SqlCommand(sqlCreateObject(57, mlngObjid), cnLocal)
+            End If
             intRecordsAffected = cmdLocal.ExecuteNonQuery
 
             ' An update of an objid with no matching row affects 0 rows and returns False.

@@ -1,3 +1,5 @@
+Imports System.Reflection
+
 ''' <summary>
 ''' Jobs 5 (manufacturers and brands), 6 (new brand), 7 (assign), 8 (similar items) and 15 (log).
 ''' </summary>
@@ -37,6 +39,15 @@ Module BrandTests
         frm.txtNewBrand.Text = "Sweetie Two"
         Unreachable(Sub() Click(frm.btnNewBrand))
         Check(gcolMessages.Last.Contains("Create Error: ") AndAlso Query("select * from seltavo.Brand where Name = 'Sweetie Two'").Rows.Count = 0, "an unreachable server gives the create error")
+        ' Save on a new brand keeps its ID and makes its Object row, so a second Save updates it.
+        Dim objBrand As New clsSLBrand With {.strName = "Sweetie Two", .lngMnfrOID = 302}
+        Check(objBrand.Save() AndAlso objBrand.Save(), "a new brand saved twice")
+        Dim dt As DataTable = Query("select B.ObjID from seltavo.Brand B join seltavo.Object O on O.ObjID = B.ObjID and O.ClsID = 57 where B.Name = 'Sweetie Two' and B.ManufacturerOID = 302")
+        Check(dt.Rows.Count = 1 AndAlso dt.Rows(0)(0) = objBrand.lngObjID, "one Brand row with its Object row, under the brand's ID")
+        Raise(frm.dgBrands, "RowEnter", New DataGridViewCellEventArgs(0, 1))
+        objBrand = GetType(frmSLmain).GetField("mobjBrand", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
+        objBrand.lngMnfrOID = 301
+        Check(objBrand.Save() AndAlso Query("select Name from seltavo.Brand where ObjID = @p0 and ManufacturerOID = 301", objBrand.lngObjID).Rows(0)(0) = "Choco Joy", "a loaded brand saved with a new manufacturer keeps its name")
     End Sub
 
     Public Sub TestClickAssignsItemToBrand()
