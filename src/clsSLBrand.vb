@@ -232,6 +232,7 @@ Public Class clsSLBrand
                 AddToLog(mstrError)
                 blnLoaded = False
                 blnContinue = False
+                cnAdmin.Close()
             End Try
             ' Exit Try jumps past the reader and close steps to the status update at the end.
             If Not blnContinue Then Exit Try

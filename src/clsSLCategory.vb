@@ -229,6 +229,7 @@ Public Class clsSLCategory
                 mstrError = errOleDb.Message
                 AddToLog(mstrError)
                 blnFill = False
+                cnn.Close()
                 GoTo SetLoadStatus
             End Try
 
@@ -503,6 +504,7 @@ CloseConnection:
         Catch objException As System.Exception
             mstrError = objException.Message				'Set global error status
             gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            cnn.Close()
             ' On failure mdtClasses may still be Nothing or an empty table, and dtClasses returns
             ' it as it is.
             Return False

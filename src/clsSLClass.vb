@@ -459,6 +459,7 @@ Public Class clsSLClass
                 mstrError = ex.Message
                 AddToLog(mstrError)
                 blnResult = False
+                pcnSQLConnection.Close()
                 GoTo cleanup
             End Try
             ' FillClass catches its own exceptions and returns False, so the reader is still
@@ -676,6 +677,7 @@ cleanup:
             ' then holds.
             mstrError = ex.Message
             gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & Me.strError)
+            pcnSQLConnection.Close()
             Return False
         End Try
         LoadItems = True

@@ -280,6 +280,7 @@ Public Class clsSLItem
 				mstrError = e.Message
 				AddToLog(mstrError)
 				blnFound = False
+				cn.Close()
 				GoTo ExitFunction
 			End Try
 
@@ -444,6 +445,7 @@ ExitFunction:
 				mstrError = e.Message
 				AddToLog(mstrError)
 				blnFound = False
+				cn.Close()
 				GoTo ExitFunction
 			End Try
 
@@ -533,6 +535,7 @@ ExitFunction:
 				mstrError = e.Message
 				AddToLog(mstrError)
 				blnFound = False
+				cn.Close()
 				GoTo ExitFunction
 			End Try
 
@@ -625,6 +628,7 @@ ExitFunction:
 				mstrError = e.Message
 				AddToLog(mstrError)
 				blnFound = False
+				cn.Close()
 				GoTo ExitFunction
 			End Try
 
@@ -715,6 +719,7 @@ ExitFunction:
 				mstrError = e.Message
 				AddToLog(mstrError)
 				blnFound = False
+				cn.Close()
 				GoTo ExitFunction
 			End Try
 

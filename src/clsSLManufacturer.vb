@@ -254,6 +254,7 @@ Public Class clsSLManufacturer
                 mstrError = excpt3.Message
                 AddToLog(mstrError)
                 blnFound = False
+                cnn.Close()
                 GoTo MyExit
             End Try
 
