@@ -447,6 +447,7 @@ Public Class clsSLBrand
             End If
         Catch excSelect As Exception
             gclsSLSettings.WriteToLogFile(2, "Problem adding " & "")
+            mstrError = excSelect.Message
             blnSaved = False
         End Try
         'new so  object
@@ -775,6 +776,7 @@ Public Class clsSLBrand
                 mdtItems = New DataTable
                 mdtItems.Load(drData)
                 drData.Close()
+                blnLoaded = True
 
             Catch excSelect As Exception
                 mstrError = excSelect.Message

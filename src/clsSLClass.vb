@@ -545,9 +545,9 @@ cleanup:
                     mlngTSDenomOID = pdr.Item("TSDenomOID")
                     mstrTSDenom = pdr.Item("TSDenom")
 
-                    ' Only the exact text "No" maps to False. The empty string that the query
-                    ' returns when no promotion value is set maps to True.
-                    If pdr.Item("Promo") = "No" Then
+                    ' The text "No", or the empty string that the query returns when no promotion
+                    ' value is set, maps to False.
+                    If pdr.Item("Promo") = "No" Or pdr.Item("Promo") = "" Then
                         mblnPromo = False
                     Else
                         mblnPromo = True

@@ -400,7 +400,9 @@ Public Class clsSLInventory
             strSQL &= " , 0 ) "
             ' SELECT @@IDENTITY returns the identity the insert just generated, and NOCOUNT ON
             ' keeps the insert's row count out of the results so the reader sees only that value.
-            strSQL &= " SELECT @@IDENTITY SET NOCOUNT ON "
+            ' NOCOUNT is turned OFF again at the end, so the update that follows on this
+            ' connection reports its row count.
+            strSQL &= " SELECT @@IDENTITY SET NOCOUNT OFF "
             If strSQL.Trim.Length = 0 Then
                 Throw New Exception("Problem with query.")
             End If

@@ -440,6 +440,7 @@ MyExit:
             mdtBrands = New DataTable
             mdtBrands.Load(dr)
             dr.Close()
+            blnFound = True
         Catch excpt3 As Exception
             mstrError = excpt3.Message
             AddToLog(mstrError)
