@@ -232,6 +232,7 @@ Public Class clsSLBrand
                 AddToLog(mstrError)
                 blnLoaded = False
                 blnContinue = False
+                cnAdmin.Close()
             End Try
             ' Exit Try jumps past the reader and close steps to the status update at the end.
             If Not blnContinue Then Exit Try
@@ -275,9 +276,9 @@ Public Class clsSLBrand
                 Do While pdr.Read()
                     lngCount += 1
                     mlngObjid = pdr("BrandOID")
-                    ' Fill sets strBrand, not strName. Save and CreateNew write strName, so a name
-                    ' to be saved must be put in strName.
+                    ' The name goes to strName as well, because Save writes strName back.
                     mstrBrand = pdr("Brand")
+                    mstrName = pdr("Brand")
                     mlngMnfrOID = pdr("MnfrOID")
                     mstrBrandID = pdr("BrandID")
                     mstrLegalName = pdr("LegalName")
@@ -344,9 +345,9 @@ Public Class clsSLBrand
             ' An objid of zero or less means the brand has not been created yet, so it is
             ' inserted. Any positive objid updates the existing row.
             If lngObjID <= 0 Then
-                strSQL = " Insert into seltavo.Brand (name, mnfrOID) values (@Name, " & mlngMnfrOID.ToString & ")  "
+                strSQL = " Insert into seltavo.Brand (name, ManufacturerOID) values (@Name, " & mlngMnfrOID.ToString & ") SELECT @@IDENTITY "
             Else
-                strSQL = " Update seltavo.Brand Set MnfrOID = " & mlngMnfrOID.ToString & ", name = @Name "
+                strSQL = " Update seltavo.Brand Set ManufacturerOID = " & mlngMnfrOID.ToString & ", name = @Name "
                 strSQL &= " where objid = " & lngObjID
             End If
 
@@ -354,6 +355,12 @@ Public Class clsSLBrand
             ' If(…, "") sends an empty string for a Nothing name, so the parameter is never left
             ' without a value.
             cmdLocal.Parameters.AddWithValue("@Name", If(mstrName, ""))
+            ' A new brand keeps its identity as its objid and gets the seltavo.object row of class
+            ' 57 that Load joins on, so the next Save updates it.
+            If lngObjID <= 0 Then
+                mlngObjid = cmdLocal.ExecuteScalar
+                cmdLocal = New SqlCommand(sqlCreateObject(57, mlngObjid), cnLocal)
+            End If
             intRecordsAffected = cmdLocal.ExecuteNonQuery
 
             ' An update of an objid with no matching row affects 0 rows and returns False.
@@ -405,7 +412,10 @@ Public Class clsSLBrand
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & excConnect.Message)
         Catch excConnect As Exception
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & excConnect.Message)
+            mstrError = excConnect.Message
         End Try
+        ' A connection that did not open cannot start the transaction, so the brand is not made.
+        If cnLocal.State <> ConnectionState.Open Then Return False
         tran = cnLocal.BeginTransaction()
 
         mstrError = ""
@@ -437,6 +447,7 @@ Public Class clsSLBrand
             End If
         Catch excSelect As Exception
             gclsSLSettings.WriteToLogFile(2, "Problem adding " & "")
+            mstrError = excSelect.Message
             blnSaved = False
         End Try
         'new so  object
@@ -765,6 +776,7 @@ Public Class clsSLBrand
                 mdtItems = New DataTable
                 mdtItems.Load(drData)
                 drData.Close()
+                blnLoaded = True
 
             Catch excSelect As Exception
                 mstrError = excSelect.Message

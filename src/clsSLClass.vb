@@ -459,6 +459,7 @@ Public Class clsSLClass
                 mstrError = ex.Message
                 AddToLog(mstrError)
                 blnResult = False
+                pcnSQLConnection.Close()
                 GoTo cleanup
             End Try
             ' FillClass catches its own exceptions and returns False, so the reader is still
@@ -544,9 +545,9 @@ cleanup:
                     mlngTSDenomOID = pdr.Item("TSDenomOID")
                     mstrTSDenom = pdr.Item("TSDenom")
 
-                    ' Only the exact text "No" maps to False. The empty string that the query
-                    ' returns when no promotion value is set maps to True.
-                    If pdr.Item("Promo") = "No" Then
+                    ' The text "No", or the empty string that the query returns when no promotion
+                    ' value is set, maps to False.
+                    If pdr.Item("Promo") = "No" Or pdr.Item("Promo") = "" Then
                         mblnPromo = False
                     Else
                         mblnPromo = True
@@ -676,6 +677,7 @@ cleanup:
             ' then holds.
             mstrError = ex.Message
             gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & Me.strError)
+            pcnSQLConnection.Close()
             Return False
         End Try
         LoadItems = True

@@ -178,7 +178,10 @@ Public Class clsSLInventory
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & exInv.Message)
         Catch ex As Exception
             gclsSLSettings.WriteToLogFile(1, "Connection exception: " & Today & ": " & ex.Message)
+            mstrError = ex.Message
         End Try
+        ' A connection that did not open cannot start the transaction, so the batch ends here.
+        If cnn.State <> ConnectionState.Open Then Return False
 
         'Start Transaction 
         trn = cnn.BeginTransaction
@@ -397,7 +400,9 @@ Public Class clsSLInventory
             strSQL &= " , 0 ) "
             ' SELECT @@IDENTITY returns the identity the insert just generated, and NOCOUNT ON
             ' keeps the insert's row count out of the results so the reader sees only that value.
-            strSQL &= " SELECT @@IDENTITY SET NOCOUNT ON "
+            ' NOCOUNT is turned OFF again at the end, so the update that follows on this
+            ' connection reports its row count.
+            strSQL &= " SELECT @@IDENTITY SET NOCOUNT OFF "
             If strSQL.Trim.Length = 0 Then
                 Throw New Exception("Problem with query.")
             End If
@@ -513,7 +518,7 @@ Public Class clsSLInventory
             ' Single quotes are doubled so a name such as O'Brien stays inside its SQL string
             ' literal.
             pstrItemName = pstrItemName.Replace("'", "''")
-            strSQL = "execute seltavo.sp_slcreateitem " & plngClassOID.ToString & "," & plngItemNum.ToString & ", '" & pstrItemName & "', '" & pstrScancode.Replace("'", "''") & "', " & pcurNC.ToString & "," & pcurLP.ToString & ""
+            strSQL = "execute seltavo.sp_slcreateitem " & plngClassOID.ToString & "," & plngItemNum.ToString & ", '" & pstrItemName & "', '" & pstrScancode.Replace("'", "''") & "', " & pcurNC.ToString(Globalization.CultureInfo.InvariantCulture) & "," & pcurLP.ToString(Globalization.CultureInfo.InvariantCulture) & ""
             obj = New SqlClient.SqlCommand(strSQL, cnn)
             ' Success means only that no exception was thrown. The value returned by the procedure
             ' is not checked, and no transaction is used.
@@ -558,7 +563,7 @@ Public Class clsSLInventory
         mstrError = ""
 
         Try
-            strSQL = "execute seltavo.sp_slUpdateItemNCLP " & plngClassOID.ToString & "," & plngItemOID.ToString & ", " & pcurNC.ToString & "," & pcurLP.ToString & ""
+            strSQL = "execute seltavo.sp_slUpdateItemNCLP " & plngClassOID.ToString & "," & plngItemOID.ToString & ", " & pcurNC.ToString(Globalization.CultureInfo.InvariantCulture) & "," & pcurLP.ToString(Globalization.CultureInfo.InvariantCulture) & ""
             obj = New SqlClient.SqlCommand(strSQL, cnn)
             ' As in CreateNewItem, success means only that the procedure ran without an exception.
             intOBJF = obj.ExecuteScalar()

@@ -254,6 +254,7 @@ Public Class clsSLManufacturer
                 mstrError = excpt3.Message
                 AddToLog(mstrError)
                 blnFound = False
+                cnn.Close()
                 GoTo MyExit
             End Try
 
@@ -439,6 +440,7 @@ MyExit:
             mdtBrands = New DataTable
             mdtBrands.Load(dr)
             dr.Close()
+            blnFound = True
         Catch excpt3 As Exception
             mstrError = excpt3.Message
             AddToLog(mstrError)

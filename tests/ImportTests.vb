@@ -1,5 +1,7 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Reflection
+Imports System.Threading
 Imports Excel = Microsoft.Office.Interop.Excel
 
 ''' <summary>
@@ -44,6 +46,19 @@ Module ImportTests
         Return CStr(Sheet(frm).Range(strCell).Value)
     End Function
 
+    ''' <summary>
+    ''' Runs a step under Swedish regional settings, whose decimal separator is a comma.
+    ''' </summary>
+    Private Function CommaDecimal(ByVal fnStep As Func(Of Boolean)) As Boolean
+        Dim objCulture As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("sv-SE")
+        Try
+            Return fnStep()
+        Finally
+            Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
+    End Function
+
     Public Sub TestImportMatchesRowsAndWritesTheSheet()
         Dim frm As frmSLmain = ImportForm()
         Check(frm.cboExcelFiles.Items.Contains("ImportTest.xlsx"), "the Import folder's spreadsheet listed")
@@ -73,6 +88,10 @@ Module ImportTests
             "(select group_concat(D.LineNum || ':' || D.ItemOID || ':' || coalesce(D.Unit1Qty, '') || '/' || coalesce(D.Unit2Qty, ''), ',') from seltavo.InvBatchDetail D where D.BatchOID = B.ObjID) as Lines from seltavo.InvBatch B")
         Check(dt.Rows.Count = 1 AndAlso dt.Rows(0)("BatchID") = dt.Rows(0)("ObjID") AndAlso dt.Rows(0)("Objs") = 1 AndAlso dt.Rows(0)("BatchDesc").StartsWith("MELRIVEX QOH Import"), "one batch with its Object row")
         Check(dt.Rows(0)("Lines") = "1:1001:/5,2:1002:/3,3:1004:7/,4:1007:/0", "a line per dgImport row in the item's sell unit, negatives as 0")
+        Dim objInventory As New clsSLInventory
+        Dim blnCreated As Boolean = True
+        Unreachable(Sub() blnCreated = objInventory.CreateQOHImportBatch())
+        Check(Not blnCreated AndAlso objInventory.strError <> "", "an unreachable server gives False and its error")
     End Sub
 
     Public Sub TestCreateItems()
@@ -92,6 +111,9 @@ Module ImportTests
         Click(frm.btnCreateItems)
         Check(Column(frm.dgNewItems, "LineMessage") = "added item & scancode,added item & scancode", "Create Items for every row")
         Check(Query("select count(*) from seltavo.Item where ClassOID = 203 and Name like 'Choco Joy %' and objid > 1012").Rows(0)(0) = 3, "three items stored in the class")
+        Check(CommaDecimal(Function() New clsSLInventory().CreateNewItem(203, 999, "Choco Joy Toffee Bar", "023456100097", 8.1, 10.5)), "an item created under comma-decimal settings")
+        dt = Query("select NetCost, ListPrice from seltavo.Item where Name = 'Choco Joy Toffee Bar'")
+        Check(dt.Rows.Count = 1 AndAlso dt.Rows(0)("NetCost") = 8.1D AndAlso dt.Rows(0)("ListPrice") = 10.5D, "its cost and price with their decimals")
     End Sub
 
     Public Sub TestUpdateCostAndPrice()
@@ -101,6 +123,9 @@ Module ImportTests
         Check(Column(frm.dgImport, "Message") = "Updated,Found: by Scancode,Updated,Found: by MnfrPartNum", "Message says Updated on the set rows")
         Dim dt As DataTable = Query("select objid, NetCost, ListPrice from seltavo.Item where objid in (1001, 1004) order by objid")
         Check(dt.Rows(0)("ListPrice") = 11.49D AndAlso dt.Rows(1)("NetCost") = 1.05D AndAlso dt.Rows(1)("ListPrice") = 1.69D, "cost and price stored")
+        Check(CommaDecimal(Function() New clsSLInventory().UpdateItemNCLP(202, 1004, 1.15, 1.79)), "an update under comma-decimal settings")
+        dt = Query("select NetCost, ListPrice from seltavo.Item where objid = 1004")
+        Check(dt.Rows(0)("NetCost") = 1.15D AndAlso dt.Rows(0)("ListPrice") = 1.79D, "its cost and price with their decimals")
     End Sub
 
     Public Sub TestExportAfterImport()
