@@ -424,7 +424,7 @@ Partial Public Class frmSLmain
 
     Private Sub btnCreateQOHBatch_Click(sender As Object, e As System.EventArgs) Handles btnCreateQOHBatch.Click
         Try
-            mobjInventory.CreateQOHImportBatch()
+            If Not mobjInventory.CreateQOHImportBatch() Then Throw New Exception(mobjInventory.strError)
         Catch ex As Exception
             mstrError = ex.Message
             rtbLog.Text &= "*** : " & mstrError & "." & vbCrLf

@@ -88,10 +88,9 @@ Module ImportTests
             "(select group_concat(D.LineNum || ':' || D.ItemOID || ':' || coalesce(D.Unit1Qty, '') || '/' || coalesce(D.Unit2Qty, ''), ',') from seltavo.InvBatchDetail D where D.BatchOID = B.ObjID) as Lines from seltavo.InvBatch B")
         Check(dt.Rows.Count = 1 AndAlso dt.Rows(0)("BatchID") = dt.Rows(0)("ObjID") AndAlso dt.Rows(0)("Objs") = 1 AndAlso dt.Rows(0)("BatchDesc").StartsWith("MELRIVEX QOH Import"), "one batch with its Object row")
         Check(dt.Rows(0)("Lines") = "1:1001:/5,2:1002:/3,3:1004:7/,4:1007:/0", "a line per dgImport row in the item's sell unit, negatives as 0")
-        Dim objInventory As New clsSLInventory
-        Dim blnCreated As Boolean = True
-        Unreachable(Sub() blnCreated = objInventory.CreateQOHImportBatch())
-        Check(Not blnCreated AndAlso objInventory.strError <> "", "an unreachable server gives False and its error")
+        gcolMessages.Clear()
+        Unreachable(Sub() Click(frm.btnCreateQOHBatch))
+        Check(gcolMessages.Count = 1 AndAlso Query("select count(*) from seltavo.InvBatch").Rows(0)(0) = 1, "an unreachable server: the error shown, no batch")
     End Sub
 
     Public Sub TestCreateItems()
