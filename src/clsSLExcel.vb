@@ -774,8 +774,10 @@ Public Class clsSLExcel
             ' The sheet is taken from the active workbook by position, not from mws.
             wks = mapp.ActiveWorkbook.Sheets(pintSheet)
             pstrWSRC = strExcelColRow(pstrRow, pstrCol)   'get the column
-            ' An empty cell gives Nothing. Numbers come back as text through late binding.
-            strvalue = wks.Range(pstrWSRC).Value
+            ' An empty cell gives Nothing. Numbers come back as text, with a decimal point under any
+            ' regional settings.
+            Dim objValue As Object = wks.Range(pstrWSRC).Value
+            If TypeOf objValue Is Double Then strvalue = CDbl(objValue).ToString(Globalization.CultureInfo.InvariantCulture) Else strvalue = objValue
             Return strvalue
         Catch ex As Exception
             Me.mstrError = ex.Message

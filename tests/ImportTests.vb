@@ -122,9 +122,18 @@ Module ImportTests
         Check(Column(frm.dgImport, "Message") = "Updated,Found: by Scancode,Updated,Found: by MnfrPartNum", "Message says Updated on the set rows")
         Dim dt As DataTable = Query("select objid, NetCost, ListPrice from seltavo.Item where objid in (1001, 1004) order by objid")
         Check(dt.Rows(0)("ListPrice") = 11.49D AndAlso dt.Rows(1)("NetCost") = 1.05D AndAlso dt.Rows(1)("ListPrice") = 1.69D, "cost and price stored")
-        Check(CommaDecimal(Function() New clsSLInventory().UpdateItemNCLP(202, 1004, 1.15, 1.79)), "an update under comma-decimal settings")
+        ' The same under comma-decimal settings: the sheet's prices are read and stored with their
+        ' decimals.
+        CloseForms()
+        CommaDecimal(Function()
+                         frm = ImportForm()
+                         Query("update seltavo.Item set NetCost = 0, ListPrice = 0 where objid = 1004")
+                         frm.dgImport.Rows(2).Cells("Update").Value = True
+                         Click(frm.btnUpdateNCLP)
+                         Return True
+                     End Function)
         dt = Query("select NetCost, ListPrice from seltavo.Item where objid = 1004")
-        Check(dt.Rows(0)("NetCost") = 1.15D AndAlso dt.Rows(0)("ListPrice") = 1.79D, "its cost and price with their decimals")
+        Check(dt.Rows(0)("NetCost") = 1.05D AndAlso dt.Rows(0)("ListPrice") = 1.69D, "cost and price stored with their decimals under comma-decimal settings")
     End Sub
 
     Public Sub TestExportAfterImport()
