@@ -972,8 +972,8 @@ Public Class clsMelriVexSnapshot
                 sqlCBObj = New SqlCommand(strSQL, sqlCNFacil)
                 sqlCBObj.Transaction = sqlTXN
                 ' sqlUpdateBatchID does not set NOCOUNT, so this count follows the setting left by
-                ' sqlCreateInvBatch and can be -1. A negative count is only logged here and does
-                ' not fail the batch.
+                ' sqlCreateInvBatch, which turns it OFF. A negative count is only logged here and
+                ' does not fail the batch.
                 intRowRtn = sqlCBObj.ExecuteNonQuery
                 If intRowRtn = 1 Then
                     gclsSLSettings.WriteToLogFile(1, "Added so object ")
@@ -1332,9 +1332,9 @@ Public Class clsMelriVexSnapshot
             strRtn &= " , 1 "
             strRtn &= " , 0 ) "
             ' With NOCOUNT ON the insert sends no row count, so the caller's reader gets the
-            ' SELECT @@IDENTITY value as its result. The trailing SET NOCOUNT ON stays in effect
-            ' on this connection for later statements that do not set it themselves.
-            strRtn &= " SELECT @@IDENTITY SET NOCOUNT ON "
+            ' SELECT @@IDENTITY value as its result. NOCOUNT is turned OFF again at the end, so
+            ' the BatchID update that follows on this connection reports its row count.
+            strRtn &= " SELECT @@IDENTITY SET NOCOUNT OFF "
             If strRtn.Trim.Length = 0 Then
                 Throw New System.Exception("Problem with query.")
             End If
