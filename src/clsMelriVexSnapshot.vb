@@ -119,7 +119,7 @@ Public Class clsMelriVexSnapshot
 
         Catch ex As Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             Return blnRtn
         End Try
     End Function
@@ -163,7 +163,7 @@ Public Class clsMelriVexSnapshot
                 strSQL &= " where O.objdeleted = 0 "
                 strSQL &= " order by T.Name "
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New System.Exception("Problem with SQL query: ")
                 Else
                     sqlCB = New SqlCommand(strSQL, sqlCN)
@@ -172,8 +172,8 @@ Public Class clsMelriVexSnapshot
                 End If
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem with SQL reader: " & Today & ": " & strError)
-                gclsSLSettings.WriteToLogFile(2, "*** " & strSQL)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL reader: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** " & strSQL)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -186,7 +186,7 @@ Public Class clsMelriVexSnapshot
                 sqlResults.Close()
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem loading datatable: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem loading datatable: " & Today & ": " & strError)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -195,12 +195,12 @@ Public Class clsMelriVexSnapshot
                 sqlCN = Nothing
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem closing SQL connection: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem closing SQL connection: " & Today & ": " & strError)
             End Try
             Return True
         Catch ex As System.Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             sqlCN.Dispose()
             Return False
         End Try
@@ -246,7 +246,7 @@ Public Class clsMelriVexSnapshot
             Return blnRtn
         Catch ex As System.Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             Return blnRtn
         End Try
     End Function
@@ -402,7 +402,7 @@ Public Class clsMelriVexSnapshot
 
         Catch ex As Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             Return blnRtn
         End Try
     End Function
@@ -442,7 +442,7 @@ Public Class clsMelriVexSnapshot
                 strSQL &= " where O.objdeleted = 0 "
                 strSQL &= " order by slotloc "
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New System.Exception("Problem with SQL query: ")
                 Else
                     sqlCB = New SqlCommand(strSQL, sqlCN)
@@ -451,8 +451,8 @@ Public Class clsMelriVexSnapshot
                 End If
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem with SQL reader: " & Today & ": " & strError)
-                gclsSLSettings.WriteToLogFile(2, "*** " & strSQL)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL reader: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** " & strSQL)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -465,7 +465,7 @@ Public Class clsMelriVexSnapshot
                 sqlResults.Close()
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem loading datatable: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem loading datatable: " & Today & ": " & strError)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -474,12 +474,12 @@ Public Class clsMelriVexSnapshot
                 sqlCN = Nothing
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem closing SQL connection: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem closing SQL connection: " & Today & ": " & strError)
             End Try
             Return True
         Catch ex As System.Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             sqlCN.Dispose()
             Return False
         End Try
@@ -525,7 +525,7 @@ Public Class clsMelriVexSnapshot
                 strSQL &= " else 0 end) < 0 "
                 strSQL &= " order by slotloc "
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New System.Exception("Problem with SQL query: ")
                 Else
                     sqlCB = New SqlCommand(strSQL, sqlCN)
@@ -534,8 +534,8 @@ Public Class clsMelriVexSnapshot
                 End If
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem with SQL reader: " & Today & ": " & strError)
-                gclsSLSettings.WriteToLogFile(2, "*** " & strSQL)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL reader: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** " & strSQL)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -548,7 +548,7 @@ Public Class clsMelriVexSnapshot
                 sqlResults.Close()
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem loading datatable: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem loading datatable: " & Today & ": " & strError)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -557,12 +557,12 @@ Public Class clsMelriVexSnapshot
                 sqlCN = Nothing
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem closing SQL connection: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem closing SQL connection: " & Today & ": " & strError)
             End Try
             Return True
         Catch ex As System.Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             sqlCN.Dispose()
             Return False
         End Try
@@ -602,7 +602,7 @@ Public Class clsMelriVexSnapshot
             Return blnRtn
         Catch ex As Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             Return blnRtn
         End Try
     End Function
@@ -672,7 +672,7 @@ Public Class clsMelriVexSnapshot
 
                 strSQL &= " order by slotloc, catnum, classnum, itemnum "
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New System.Exception("Problem with SQL query: ")
                 Else
                     ' sqlCB is reused here rather than rebuilt because AddLocParams has already
@@ -685,8 +685,8 @@ Public Class clsMelriVexSnapshot
                 End If
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem with SQL reader: " & Today & ": " & strError)
-                gclsSLSettings.WriteToLogFile(2, "*** " & strSQL)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL reader: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** " & strSQL)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -699,7 +699,7 @@ Public Class clsMelriVexSnapshot
                 sqlResults.Close()
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem loading datatable: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem loading datatable: " & Today & ": " & strError)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -708,12 +708,12 @@ Public Class clsMelriVexSnapshot
                 sqlCN = Nothing
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem closing SQL connection: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem closing SQL connection: " & Today & ": " & strError)
             End Try
             Return True
         Catch ex As System.Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             sqlCN.Dispose()
             Return False
         End Try
@@ -772,7 +772,7 @@ Public Class clsMelriVexSnapshot
 
                 strSQL &= " order by slotloc, catnum, classnum, itemnum "
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New System.Exception("Problem with SQL query: ")
                 Else
                     ' As in LoadLocItemsDB, sqlCB already holds the @Loc parameters from
@@ -784,8 +784,8 @@ Public Class clsMelriVexSnapshot
                 End If
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem with SQL reader: " & Today & ": " & strError)
-                gclsSLSettings.WriteToLogFile(2, "*** " & strSQL)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL reader: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** " & strSQL)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -798,7 +798,7 @@ Public Class clsMelriVexSnapshot
                 sqlResults.Close()
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem loading datatable: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem loading datatable: " & Today & ": " & strError)
                 Throw New System.Exception(strError)
             End Try
             Try
@@ -807,12 +807,12 @@ Public Class clsMelriVexSnapshot
                 sqlCN = Nothing
             Catch ex As System.Exception
                 strError = ex.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem closing SQL connection: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem closing SQL connection: " & Today & ": " & strError)
             End Try
             Return True
         Catch ex As System.Exception
             strError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             sqlCN.Dispose()
             Return False
         End Try
@@ -962,7 +962,7 @@ Public Class clsMelriVexSnapshot
                 Throw New Exception("couldn't create audit batch " & intObjID.ToString)
             End If
         Catch ex As System.Exception
-            gclsSLSettings.WriteToLogFile(2, "Problem adding audit batch")
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding audit batch")
             blnPass = False
         End Try
         If blnPass Then
@@ -982,10 +982,10 @@ Public Class clsMelriVexSnapshot
                 ElseIf intRowRtn = 0 Then
                     gclsSLSettings.WriteToLogFile(1, "No so object exist ")
                 Else
-                    gclsSLSettings.WriteToLogFile(2, "Problem adding so object ")
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object ")
                 End If
             Catch ex As System.Exception
-                gclsSLSettings.WriteToLogFile(2, "Problem adding so object")
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object")
                 blnPass = False
             End Try
         End If
@@ -1004,11 +1004,11 @@ Public Class clsMelriVexSnapshot
                 ElseIf intRowRtn = 0 Then
                     gclsSLSettings.WriteToLogFile(1, "No so object exist ")
                 Else
-                    gclsSLSettings.WriteToLogFile(2, "Problem adding so object ")
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object ")
                     blnPass = False
                 End If
             Catch ex As System.Exception
-                gclsSLSettings.WriteToLogFile(2, "Problem adding inv batch object")
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding inv batch object")
                 blnPass = False
             End Try
         End If
@@ -1038,7 +1038,7 @@ Public Class clsMelriVexSnapshot
                     ElseIf intRowRtn = 0 Then
                         gclsSLSettings.WriteToLogFile(1, "No RO Lines exist for " & row.Item("Item") & " Line: " & intRow.ToString)
                     Else
-                        gclsSLSettings.WriteToLogFile(2, "Problem Adding RO Lines " & row.Item("Item") & " Line: " & intRow.ToString)
+                        gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem Adding RO Lines " & row.Item("Item") & " Line: " & intRow.ToString)
                         ' The first negative count stops the loop, so the whole batch rolls back.
                         blnPass = False
                         Exit For
@@ -1123,7 +1123,7 @@ Public Class clsMelriVexSnapshot
                 Throw New Exception("couldn't create audit batch " & intObjID.ToString)
             End If
         Catch ex As System.Exception
-            gclsSLSettings.WriteToLogFile(2, "Problem adding audit batch")
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding audit batch")
             blnPass = False
         End Try
         If blnPass Then
@@ -1142,10 +1142,10 @@ Public Class clsMelriVexSnapshot
                 ElseIf intRowRtn = 0 Then
                     gclsSLSettings.WriteToLogFile(1, "No so object exist ")
                 Else
-                    gclsSLSettings.WriteToLogFile(2, "Problem adding so object ")
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object ")
                 End If
             Catch ex As System.Exception
-                gclsSLSettings.WriteToLogFile(2, "Problem adding so object")
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object")
                 blnPass = False
             End Try
         End If
@@ -1162,11 +1162,11 @@ Public Class clsMelriVexSnapshot
                 ElseIf intRowRtn = 0 Then
                     gclsSLSettings.WriteToLogFile(1, "No so object exist ")
                 Else
-                    gclsSLSettings.WriteToLogFile(2, "Problem adding so object ")
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object ")
                     blnPass = False
                 End If
             Catch ex As System.Exception
-                gclsSLSettings.WriteToLogFile(2, "Problem adding inv batch object")
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding inv batch object")
                 blnPass = False
             End Try
         End If
@@ -1191,7 +1191,7 @@ Public Class clsMelriVexSnapshot
                     ElseIf intRowRtn = 0 Then
                         gclsSLSettings.WriteToLogFile(1, "No RO Lines exist for " & row.Item("Item") & " Line: " & intRow.ToString)
                     Else
-                        gclsSLSettings.WriteToLogFile(2, "Problem Adding RO Lines " & row.Item("Item") & " Line: " & intRow.ToString)
+                        gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem Adding RO Lines " & row.Item("Item") & " Line: " & intRow.ToString)
                         blnPass = False
                         Exit For
                     End If
@@ -1287,7 +1287,7 @@ Public Class clsMelriVexSnapshot
             Return strRtn
         Catch ex As System.Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateObject add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateObject add Error: " & Today & ": " & strError)
             Return strRtn
         End Try
     End Function
@@ -1341,7 +1341,7 @@ Public Class clsMelriVexSnapshot
             Return strRtn
         Catch ex As System.Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateInvBatch add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateInvBatch add Error: " & Today & ": " & strError)
             Return strRtn
         End Try
     End Function
@@ -1367,7 +1367,7 @@ Public Class clsMelriVexSnapshot
             Return strRtn
         Catch ex As System.Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlUpdateBatchID add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlUpdateBatchID add Error: " & Today & ": " & strError)
             Return strRtn
         End Try
     End Function
@@ -1440,7 +1440,7 @@ Public Class clsMelriVexSnapshot
             Return strRtn
         Catch ex As System.Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateInvBatchDetail add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateInvBatchDetail add Error: " & Today & ": " & strError)
             Return strRtn
         End Try
     End Function

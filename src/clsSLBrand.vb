@@ -446,7 +446,7 @@ Public Class clsSLBrand
                 Throw New Exception("couldn't create " & lngNewID.ToString)
             End If
         Catch excSelect As Exception
-            gclsSLSettings.WriteToLogFile(2, "Problem adding " & "")
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding " & "")
             mstrError = excSelect.Message
             blnSaved = False
         End Try
@@ -467,11 +467,11 @@ Public Class clsSLBrand
                 ElseIf intRet = 0 Then
                     gclsSLSettings.WriteToLogFile(1, "No so object exist " & "")
                 Else
-                    gclsSLSettings.WriteToLogFile(2, "Problem adding so object " & "")
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object " & "")
                     blnSaved = False
                 End If
             Catch excSelect As Exception
-                gclsSLSettings.WriteToLogFile(2, "Problem adding inv batch object")
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding inv batch object")
                 blnSaved = False
             End Try
         End If
@@ -603,7 +603,7 @@ Public Class clsSLBrand
             End If
         Catch excAdd As Exception
             mstrError = excAdd.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateObject add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateObject add Error: " & Today & ": " & strError)
             sqlCreateObject = strSQL
         End Try
     End Function
@@ -642,7 +642,7 @@ Public Class clsSLBrand
             End If
         Catch excAdd As Exception
             mstrError = excAdd.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateBrand add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateBrand add Error: " & Today & ": " & strError)
             sqlCreateBrand = strSQL
         End Try
     End Function
@@ -749,7 +749,7 @@ Public Class clsSLBrand
                 strSQL &= " order by T.name, C.name, I.Name "
 
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New Exception("Problem with SQL query: " & "")
                 Else
 
@@ -866,7 +866,7 @@ Public Class clsSLBrand
                 strSQL &= " order by I.Name "
 
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New Exception("Problem with SQL query: " & "")
                 Else
 

@@ -462,7 +462,7 @@ CloseConnection:
                 strSQL = strSQL & " order by C.Name "
 
                 If strSQL.Trim.Length = 0 Then
-                    gclsSLSettings.WriteToLogFile(2, "Problem with SQL query: " & Today)
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL query: " & Today)
                     Throw New Exception("Problem with SQL query: ")
                 End If
 
@@ -471,8 +471,8 @@ CloseConnection:
 
             Catch errOleDb As System.Exception
                 mstrError = errOleDb.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem with SQL reader: " & Today & ": " & strError)
-                gclsSLSettings.WriteToLogFile(2, "*** " & strSQL)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem with SQL reader: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** " & strSQL)
                 Throw New Exception(mstrError)
             End Try
 
@@ -486,7 +486,7 @@ CloseConnection:
                 objReader.Close()
             Catch errOleDb As System.Exception
                 mstrError = errOleDb.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem loading datatable: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem loading datatable: " & Today & ": " & strError)
                 Throw New Exception(mstrError)
             End Try
 
@@ -496,14 +496,14 @@ CloseConnection:
                 cnn = Nothing
             Catch errOleDb As System.Exception
                 mstrError = errOleDb.Message
-                gclsSLSettings.WriteToLogFile(2, "Problem closing SQL connection: " & Today & ": " & strError)
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem closing SQL connection: " & Today & ": " & strError)
             End Try
 
             Return True
 
         Catch objException As System.Exception
             mstrError = objException.Message				'Set global error status
-            gclsSLSettings.WriteToLogFile(2, "*** Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "*** Error: " & Today & ": " & strError)
             cnn.Close()
             ' On failure mdtClasses may still be Nothing or an empty table, and dtClasses returns
             ' it as it is.

@@ -205,7 +205,7 @@ Public Class clsSLInventory
                 Throw New Exception("couldn't create audit batch " & intBatchID.ToString)
             End If
         Catch ex As Exception
-            gclsSLSettings.WriteToLogFile(2, "Problem adding audit batch")
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding audit batch")
             blnCommit = False
         End Try
 
@@ -225,11 +225,11 @@ Public Class clsSLInventory
                 ElseIf intOBJF = 0 Then
                     gclsSLSettings.WriteToLogFile(1, "No so object exist ")
                 Else
-                    gclsSLSettings.WriteToLogFile(2, "Problem adding so object ")
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object ")
                 End If
 
             Catch ex As Exception
-                gclsSLSettings.WriteToLogFile(2, "Problem adding so object")
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object")
                 blnCommit = False
             End Try
         End If
@@ -250,11 +250,11 @@ Public Class clsSLInventory
                 ElseIf intOBJF = 0 Then
                     gclsSLSettings.WriteToLogFile(1, "No so object exist ")
                 Else
-                    gclsSLSettings.WriteToLogFile(2, "Problem adding so object ")
+                    gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding so object ")
                     blnCommit = False
                 End If
             Catch exIB_O As Exception
-                gclsSLSettings.WriteToLogFile(2, "Problem adding inv batch object")
+                gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem adding inv batch object")
                 blnCommit = False
             End Try
         End If
@@ -282,7 +282,7 @@ Public Class clsSLInventory
                     ElseIf intOBJF = 0 Then
                         gclsSLSettings.WriteToLogFile(1, "No RO Lines exist for " & dr1("ItemOID") & " Line: " & lngCTR.ToString)
                     Else
-                        gclsSLSettings.WriteToLogFile(2, "Problem Adding RO Lines " & dr1("ItemOID") & " Line: " & lngCTR.ToString)
+                        gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "Problem Adding RO Lines " & dr1("ItemOID") & " Line: " & lngCTR.ToString)
                         blnCommit = False
                         ' Exit Try leaves the loop at the first bad line. Any lines already
                         ' inserted are undone by the rollback.
@@ -353,7 +353,7 @@ Public Class clsSLInventory
             sqlCreateObject = strSQL
         Catch ex As Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateObject add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateObject add Error: " & Today & ": " & strError)
             sqlCreateObject = strSQL
         End Try
     End Function
@@ -409,7 +409,7 @@ Public Class clsSLInventory
             sqlCreateQOHImportBatch = strSQL
         Catch ex As Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateInvBatch add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateInvBatch add Error: " & Today & ": " & strError)
             sqlCreateQOHImportBatch = strSQL
         End Try
     End Function
@@ -431,7 +431,7 @@ Public Class clsSLInventory
             sqlUpdateBatchID = strSQL
         Catch ex As Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlUpdateBatchID add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlUpdateBatchID add Error: " & Today & ": " & strError)
             sqlUpdateBatchID = strSQL
         End Try
     End Function
@@ -487,7 +487,7 @@ Public Class clsSLInventory
             sqlCreateInvBatchDetail = strSQL
         Catch ex As Exception
             mstrError = ex.Message
-            gclsSLSettings.WriteToLogFile(2, "sqlCreateInvBatchDetail add Error: " & Today & ": " & strError)
+            gclsSLSettings.WriteToLogFile(enumLogItem.inteError, "sqlCreateInvBatchDetail add Error: " & Today & ": " & strError)
             sqlCreateInvBatchDetail = strSQL
         End Try
     End Function
