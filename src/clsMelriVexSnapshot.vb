@@ -993,7 +993,7 @@ Public Class clsMelriVexSnapshot
             Try
                 ' Adds a seltavo.Object row of class 39 with the same ID as the InvBatch identity. A
                 ' negative count or an error fails the batch.
-                strSQL = sqlCreateObject(39, intObjID)
+                strSQL = sqlCreateObject(enumSELTAVOClassID.inteSELTAVOInvBatchClass, intObjID)
                 sqlCBBatchLinelabor = New SqlCommand(strSQL, sqlCNFacil)
                 sqlCBBatchLinelabor.Transaction = sqlTXN
                 intRowRtn = sqlCBBatchLinelabor.ExecuteNonQuery
@@ -1151,7 +1151,7 @@ Public Class clsMelriVexSnapshot
         End If
         If blnPass Then
             Try
-                strSQL = sqlCreateObject(39, intObjID)
+                strSQL = sqlCreateObject(enumSELTAVOClassID.inteSELTAVOInvBatchClass, intObjID)
                 sqlCBBatchLinelabor = New SqlCommand(strSQL, sqlCNFacil)
                 sqlCBBatchLinelabor.Transaction = sqlTXN
                 intRowRtn = sqlCBBatchLinelabor.ExecuteNonQuery

@@ -359,7 +359,7 @@ Public Class clsSLBrand
             ' 57 that Load joins on, so the next Save updates it.
             If lngObjID <= 0 Then
                 mlngObjid = cmdLocal.ExecuteScalar
-                cmdLocal = New SqlCommand(sqlCreateObject(57, mlngObjid), cnLocal)
+                cmdLocal = New SqlCommand(sqlCreateObject(enumSELTAVOClassID.inteSELTAVOBrandClass, mlngObjid), cnLocal)
             End If
             intRecordsAffected = cmdLocal.ExecuteNonQuery
 
@@ -456,7 +456,7 @@ Public Class clsSLBrand
                 ' Class id 57 must match the clsid that Load joins on. Otherwise the new brand
                 ' cannot be loaded back. lngNewID is narrowed to Integer here, and a value above
                 ' 2,147,483,647 throws. The Catch then turns that into a rollback.
-                strSQL = sqlCreateObject(57, lngNewID)
+                strSQL = sqlCreateObject(enumSELTAVOClassID.inteSELTAVOBrandClass, lngNewID)
                 cmdObject = New SqlCommand(strSQL, cnLocal)
                 cmdObject.Transaction = tran
                 intRet = cmdObject.ExecuteNonQuery

@@ -238,7 +238,7 @@ Public Class clsSLInventory
             Try
                 ' This adds the seltavo.Object row for the new batch, with class 39 and ObjID set to
                 ' the batch ID. It must use the renumbered batch ID, so it runs after the update.
-                strSQL = sqlCreateObject(39, intBatchID)
+                strSQL = sqlCreateObject(enumSELTAVOClassID.inteSELTAVOInvBatchClass, intBatchID)
                 obj = New SqlClient.SqlCommand(strSQL, cnn)
                 obj.Transaction = trn
                 intOBJF = obj.ExecuteNonQuery()
