@@ -896,9 +896,9 @@ Public Class clsMelriVexSnapshot
         Try
             Select Case intBatchType
                 Case 1 'batch Per Loc
-                    Dim array1 As String() = Me.strLocs.Split(Convert.ToChar(","))
+                    Dim aryLocs As String() = Me.strLocs.Split(Convert.ToChar(","))
                     Dim LocStr As String
-                    For Each LocStr In array1
+                    For Each LocStr In aryLocs
                         If Not CreateInvBatchByLoc(LocStr) Then blnRtn = False
                     Next
                 Case Else

@@ -492,8 +492,8 @@ Public Class clsSLBrand
             cnLocal.Dispose()
             cnLocal = Nothing
             CreateNew = blnSaved
-        Catch excExclass As Exception
-            mstrError = "Problem adding ib" & excExclass.Message
+        Catch excClose As Exception
+            mstrError = "Problem adding ib" & excClose.Message
             Return False
         End Try
     End Function

@@ -148,7 +148,7 @@ Public Class clsSLInventory
     ''' </summary>
     Public Function CreateQOHImportBatch() As Boolean
         Dim cnn As New SqlConnection
-        Dim conn_Renamed As New SqlCommand
+        Dim cmdUpdate As New SqlCommand
         ' Each command starts as an empty instance, so the disposals at the end never meet
         ' Nothing, even when a step was skipped.
         Dim dctn As New SqlCommand
@@ -213,9 +213,9 @@ Public Class clsSLInventory
             Try
                 Dim strBatchDesc As String = "MELRIVEX QOH Import: "
                 strSQL = sqlUpdateBatchID(intBatchID, strBatchDesc)
-                conn_Renamed = New SqlClient.SqlCommand(strSQL, cnn)
-                conn_Renamed.Transaction = trn
-                intOBJF = conn_Renamed.ExecuteNonQuery()
+                cmdUpdate = New SqlClient.SqlCommand(strSQL, cnn)
+                cmdUpdate.Transaction = trn
+                intOBJF = cmdUpdate.ExecuteNonQuery()
                 ' At this step only an exception clears blnCommit. A negative count is logged but
                 ' does not stop the batch.
                 If intOBJF = 1 Then
@@ -304,7 +304,7 @@ Public Class clsSLInventory
         Try
             dctn.Dispose()
             dtl.Dispose()
-            conn_Renamed.Dispose()
+            cmdUpdate.Dispose()
             obj.Dispose()
             cnn.Close()
             cnn.Dispose()
