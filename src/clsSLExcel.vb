@@ -163,7 +163,7 @@ Public Class clsSLExcel
             mstrDataFieldFormat(pindex) = Value
         End Set
     End Property
-    'Returns "Cantor Column Row" from ROW (Number) and COL (Number).
+    'Returns "Excel Column Row" from ROW (Number) and COL (Number).
     'ie. CR(2, 4) = B4 (Not C12).  Column always preceeded letter.  Subsequent Rs
     'result is A, B, C....Z, AA, BB, CC...etc. 
     'pstrcol - is column and row as string ie. CR(1, 4) = $A$4 (Zero begin)
@@ -721,18 +721,18 @@ Public Class clsSLExcel
             rng.Columns.AutoFit()
         End If
     End Sub
-    Public Sub WSRowHeight(ByVal pstrRange As String, ByVal pintWidth As Integer)
+    Public Sub WSRowHeight(ByVal pstrRange As String, ByVal pintHeight As Integer)
         Dim rng As Excel.Range
         If pstrRange.Length > 0 Then
             rng = mapp.ActiveSheet.Range(pstrRange)
-            rng.RowHeight = pintWidth
+            rng.RowHeight = pintHeight
         End If
     End Sub
-    Public Sub WSRowHeightSNG(ByVal pstrRange As String, ByVal psngWidth As Single)
+    Public Sub WSRowHeightSNG(ByVal pstrRange As String, ByVal psngHeight As Single)
         Dim rng As Excel.Range
         If pstrRange.Length > 0 Then
             rng = mapp.ActiveSheet.Range(pstrRange)
-            rng.RowHeight = psngWidth
+            rng.RowHeight = psngHeight
         End If
     End Sub
     Public Sub WSColWidth(ByVal pstrRange As String, ByVal pintWidth As Integer)
@@ -1159,7 +1159,6 @@ Public Class clsSLExcel
         Dim pstrFile As String = ""
 
         'Assign cell in Excel sheet where Picture will be placed. 
-        Dim pcrcell As String = "A1"
         rng = mapp.ActiveSheet.Range(pstrCR)
         pstrFile = pstrFilename
         ' Loading the image first makes a missing or unreadable file throw before anything is
@@ -1179,7 +1178,6 @@ Public Class clsSLExcel
         Dim pstrFile As String = ""
 
         'Assign cell in Excel sheet where Picture will be placed. 
-        Dim pcrcell As String = "A1"
         rng = mapp.ActiveSheet.Range(pstrCR)
         pstrFile = pstrFilename
         xlPic = System.Drawing.Image.FromFile(pstrFile)
@@ -1196,7 +1194,6 @@ Public Class clsSLExcel
         Dim pstrFile As String = ""
 
         'Assign cell in Excel sheet where Picture will be placed. 
-        Dim pcrcell As String = "A1"
         rng = mapp.ActiveSheet.Range(pstrCR)
         pstrFile = pstrFilename
         xlPic = System.Drawing.Image.FromFile(pstrFile)
@@ -1370,7 +1367,6 @@ Public Class clsSLExcel
     Public Sub PTCreate(ByVal pintDestTab As Integer, ByVal pstrDestCR As String, ByVal pintSrcTab As Integer, ByVal pintBegCol As Integer, ByVal pintBegRow As Integer,
         ByVal pintEndCol As Integer, ByVal pintEndRow As Integer)
         Dim rngDest As Excel.Range
-        Dim rngSrc As Excel.Range
         Dim pstrCRBeg As String = ""
         Dim pstrCREnd As String = ""
         Dim pstrCRRange As String = ""
@@ -1473,8 +1469,7 @@ Public Class clsSLExcel
                         pt.PivotFields(Me.strDataField(i)).Orientation = Excel.XlPivotFieldOrientation.xlDataField
                         'DATA FIELD CALC METHOD
                         Dim pt1 As Object = pt.PivotFields("Sum of " & Me.strDataField(i))
-                        Dim pstr As String = Me.strDataFieldCalc(i)
-                        Select Case pstr
+                        Select Case Me.strDataFieldCalc(i)
                             Case "Avg"
                                 ' The caption becomes, for example, "Amount (Avg)".
                                 pt1.Caption = Me.strDataField(i) & " " & "(" & Me.strDataFieldCalc(i) & ")"
@@ -2026,8 +2021,6 @@ Public Class clsSLExcel
 
     'Add a sheet to a worksheet object designated by index, wsIndex.  Should increment the default sheet name.
     Public Sub WSAdd(ByVal pstrname As String)
-        Dim r As Excel.Range
-        Dim i As Integer
         If mapp.ActiveSheet Is Nothing Then
         End If
     End Sub
@@ -2076,7 +2069,6 @@ Public Class clsSLExcel
         Dim intSrcRowBeg As Integer
         Dim intSrcColBeg As Integer
         Dim intSrcRowEnd As Integer
-        Dim strRange As String = ""
         ' The start cell is read as one letter and one digit, so "A4" gives column 1, row 4. A row
         ' of 10 or more is cut to its first digit.
         intSrcColBeg = intExcelCol(pstrSrcCR.Substring(0, 1))
@@ -2103,8 +2095,7 @@ Public Class clsSLExcel
             Next
             ' For example, start "A6" with "Grand Total" in A20 and row 6 filled from A to C gives
             ' "$A$6:$C$19".
-            strRange = strExcelColRow(intSrcRowBeg.ToString, intSrcColBeg.ToString) & ":" & strExcelColRow(pintSrcRowEnd.ToString, pintSrcColEnd.ToString)
-            Return strRange
+            Return strExcelColRow(intSrcRowBeg.ToString, intSrcColBeg.ToString) & ":" & strExcelColRow(pintSrcRowEnd.ToString, pintSrcColEnd.ToString)
         Catch ex As Exception
             mstrError = ex.Message
             Return "A1"
