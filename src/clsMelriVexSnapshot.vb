@@ -134,7 +134,6 @@ Public Class clsMelriVexSnapshot
         Dim strSQL As String = ""
         sqlCN = New SqlConnection
         sqlCB = New SqlCommand
-        Dim stmJoin As String = ""
         Try
             Try
                 sqlCN.ConnectionString = gstrAdminCnn
@@ -154,7 +153,6 @@ Public Class clsMelriVexSnapshot
 
                 ' MSA is YES when the category has a reportformatcategory row for format 1 and NO
                 ' otherwise. The left join keeps categories that have no such row.
-                Dim intTSOID As Integer = 1
                 'Build SQL string
                 strSQL = " select T.Name, T.num, T.objid, case isnull(M.Categoryoid, 0) when 0 then 'NO' else 'YES' end as MSA "
                 strSQL &= " from seltavo.Category T "
@@ -264,7 +262,6 @@ Public Class clsMelriVexSnapshot
         Dim strSQL As String = ""
         sqlCN = New SqlConnection
         sqlCB = New SqlCommand
-        Dim stmJoin As String = ""
         Dim blnContinue As Boolean = True
         Try
             sqlCN.ConnectionString = gstrAdminCnn
@@ -413,7 +410,6 @@ Public Class clsMelriVexSnapshot
         Dim strSQL As String = ""
         sqlCN = New SqlConnection
         sqlCB = New SqlCommand
-        Dim stmJoin As String = ""
         Try
             Try
                 sqlCN.ConnectionString = gstrAdminCnn
@@ -491,7 +487,6 @@ Public Class clsMelriVexSnapshot
         Dim strSQL As String = ""
         sqlCN = New SqlConnection
         sqlCB = New SqlCommand
-        Dim stmJoin As String = ""
         Try
             Try
                 sqlCN.ConnectionString = gstrAdminCnn
@@ -614,7 +609,6 @@ Public Class clsMelriVexSnapshot
         Dim strSQL As String = ""
         sqlCN = New SqlConnection
         sqlCB = New SqlCommand
-        Dim stmJoin As String = ""
         Try
             Try
                 sqlCN.ConnectionString = gstrAdminCnn
@@ -726,7 +720,6 @@ Public Class clsMelriVexSnapshot
         Dim strSQL As String = ""
         sqlCN = New SqlConnection
         sqlCB = New SqlCommand
-        Dim stmJoin As String = ""
         Try
             Try
                 sqlCN.ConnectionString = gstrAdminCnn
@@ -1015,7 +1008,6 @@ Public Class clsMelriVexSnapshot
         If blnPass Then
             Try
                 Dim intLine As Integer = 0
-                Dim intSubLine As Integer = 0
                 Dim row As DataRow    'Go thru each description and add a line per description
                 Dim intRow As Integer
                 ' Rows come from the last LoadItemsDB. Changing strLocs or blnExcZeros afterwards
@@ -1173,7 +1165,6 @@ Public Class clsMelriVexSnapshot
         If blnPass Then
             Try
                 Dim intLine As Integer = 0
-                Dim intSubLine As Integer = 0
                 Dim row As DataRow    'Go thru each description and add a line per description
                 Dim intRow As Integer
                 For intRow = 0 To mdtItemsDB.Rows.Count - 1

@@ -190,7 +190,6 @@ Public Class clsSLBrand
         Dim strSQL As String = ""
         Dim cnAdmin As New SqlConnection
         Dim cmdLocal As New SqlCommand
-        Dim strStatus As String = ""
         Try
 
             'Make the connection to the Admin database
@@ -269,7 +268,6 @@ Public Class clsSLBrand
     ''' rows, or more than one row, returns False and is logged.
     ''' </summary>
     Private Function Fill(ByVal pdr As SqlDataReader) As Boolean
-        Dim blnFilled As Boolean = False
         Try
             Dim lngCount As Integer = 0
             If pdr.HasRows Then
@@ -303,7 +301,6 @@ Public Class clsSLBrand
         Catch excFill As Exception
             mstrError = excFill.Message
             AddToLog(mstrError)
-            blnFilled = False
         End Try
     End Function
 
@@ -313,7 +310,6 @@ Public Class clsSLBrand
         Dim strSQL As String = ""
         Dim cnLocal As New SqlConnection
         Dim cmdLocal As New SqlCommand
-        Dim strStatus As String = ""
 
         'Make the connection to the Admin database
         Try
@@ -340,7 +336,6 @@ Public Class clsSLBrand
         Try
             mstrError = ""
             Dim intRecordsAffected As Integer
-            Dim intStep As Integer = 1
 
             ' An objid of zero or less means the brand has not been created yet, so it is
             ' inserted. Any positive objid updates the existing row.
@@ -504,7 +499,6 @@ Public Class clsSLBrand
         Dim strSQL As String = ""
         Dim cnLocal As New SqlConnection
         Dim cmdLocal As New SqlCommand
-        Dim strStatus As String = ""
 
         'Make the connection to the Admin database
         Try
@@ -691,7 +685,6 @@ Public Class clsSLBrand
         Dim strSQL As String = ""
         Dim cnAdmin As New SqlConnection
         Dim cmdLocal As New SqlCommand
-        Dim strStatus As String = ""
         'Make the connection to the Admin database
         Try
             cnAdmin.ConnectionString = gstrAdminCnn
@@ -716,7 +709,6 @@ Public Class clsSLBrand
         If blnContinue Then
             Try
                 mstrError = ""
-                Dim intRecordsAffected As Integer = 1
                 strSQL = " select T.name as Category, ISNULL(M.name,'Misc') as Mnfr, ISNULL(B.Name, 'Misc') as Brand, C.name as Class, I.Name as Item "
                 ' Each UDA lookup is a scalar subquery, so it must match at most one row.
                 ' Otherwise SQL Server rejects the whole query.
@@ -831,7 +823,6 @@ Public Class clsSLBrand
         Dim strSQL As String = ""
         Dim cnAdmin As New SqlConnection
         Dim cmdLocal As New SqlCommand
-        Dim strStatus As String = ""
         'Make the connection to the Admin database
         Try
             cnAdmin.ConnectionString = gstrAdminCnn

@@ -177,8 +177,6 @@ Public Class clsSLCategory
 
         cnn = New SqlConnection
         cmdSQL = New SqlCommand
-        Dim objDataSet As DataSet
-        Dim strTestSQL As String = ""
 
         Load = False
         Try
@@ -427,11 +425,9 @@ CloseConnection:
         Dim cnn As SqlConnection                    'sql connection
         Dim objReader As SqlDataReader              'data reader
         Dim strSQL As String = ""           'sql statement
-        Dim strTestSQL As String = ""
 
         cnn = New SqlConnection
         cmdSQL = New SqlCommand
-        Dim objDataSet As DataSet
 
         Try
 
@@ -452,7 +448,6 @@ CloseConnection:
 
             Try
                 mstrError = ""
-                Dim intCount As Integer = 1
 
                 strSQL = " select C.Name, C.num, C.objid "
                 strSQL = strSQL & " from seltavo.Class C "

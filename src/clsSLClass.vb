@@ -398,7 +398,6 @@ Public Class clsSLClass
         Dim pstrSQL As String = ""
         pcnSQLConnection = New SqlClient.SqlConnection
         pcmdSQLCommand = New SqlClient.SqlCommand
-        Dim pstrMessage As String = ""
         Try   ' General error trapping
             Try ' for connection initialization
                 pcnSQLConnection.ConnectionString = gstrAdminCnn
@@ -611,7 +610,6 @@ cleanup:
         Dim pstrSQL As String = ""
         pcnSQLConnection = New SqlClient.SqlConnection
         pcmdSQLCommand = New SqlClient.SqlCommand
-        Dim pstrMessage As String = ""
         Try   ' General error trapping
             Try ' for connection initialization
                 pcnSQLConnection.ConnectionString = gstrAdminCnn
@@ -629,7 +627,6 @@ cleanup:
             End Try
             Try
                 mstrError = ""
-                Dim intx As Integer = 1
                 pstrSQL = " select I.Name, I.num, I.objid, I.SlotLocation "
                 pstrSQL += " from seltavo.Item I "
                 pstrSQL += " join seltavo.object O on (O.clsid =2 and O.objid =I.objid) "

@@ -262,7 +262,6 @@ Public Class clsSLInventory
         If blnCommit Then
             Try
                 Dim intLineCount As Integer = 0
-                Dim intLineNumber As Integer = 0
                 Dim dr1 As DataRow
                 For lngCTR = 0 To mdtItemsDB.Rows.Count - 1
                     dr1 = mdtItemsDB.Rows.Item(lngCTR)
@@ -496,8 +495,7 @@ Public Class clsSLInventory
         Dim obj As New System.Data.SqlClient.SqlCommand
         Dim strSQL As String = ""
         Dim intOBJF As Integer = 0
-        Dim blnCommit As Boolean = True
-        Dim intBatchID As Integer = -1 : Dim blnInsert As Boolean = False
+        Dim blnInsert As Boolean = False
 
         Try
             cnn.ConnectionString = gstrAdminCnn
@@ -544,8 +542,7 @@ Public Class clsSLInventory
         Dim obj As New System.Data.SqlClient.SqlCommand
         Dim strSQL As String = ""
         Dim intOBJF As Integer = 0
-        Dim blnCommit As Boolean = True
-        Dim intBatchID As Integer = -1 : Dim blnInsert As Boolean = False
+        Dim blnInsert As Boolean = False
 
         Try
             cnn.ConnectionString = gstrAdminCnn

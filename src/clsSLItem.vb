@@ -230,7 +230,6 @@ Public Class clsSLItem
 		Dim cn As SqlConnection
 		Dim cmTemp As SqlCommand
 		Dim strSQL As String = ""
-		Dim strCriteria As String = ""
 		Dim blnFound As Boolean = False
 
 		cn = New SqlConnection
@@ -394,7 +393,6 @@ ExitFunction:
 		Dim cn As SqlConnection
 		Dim cmTemp As SqlCommand
 		Dim strSQL As String = ""
-		Dim strCriteria As String = ""
 		Dim blnFound As Boolean = False
 
 		cn = New SqlConnection
@@ -488,7 +486,6 @@ ExitFunction:
 		Dim cn As SqlConnection
 		Dim cmTemp As SqlCommand
 		Dim strSQL As String = ""
-		Dim strCriteria As String = ""
 		Dim blnFound As Boolean = False
 
 		cn = New SqlConnection
@@ -578,7 +575,6 @@ ExitFunction:
 		Dim cn As SqlConnection
 		Dim cmTemp As SqlCommand
 		Dim strSQL As String = ""
-		Dim strCriteria As String = ""
 		Dim blnFound As Boolean = False
 
 		cn = New SqlConnection()
@@ -670,7 +666,6 @@ ExitFunction:
 		Dim cn As SqlConnection
 		Dim cmTemp As SqlCommand
 		Dim strSQL As String = ""
-		Dim strCriteria As String = ""
 		Dim blnFound As Boolean = False
 
 		cn = New SqlConnection()

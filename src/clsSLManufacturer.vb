@@ -204,7 +204,6 @@ Public Class clsSLManufacturer
 
         cnn = New SqlConnection
         cmd = New SqlCommand
-        Dim strWhere As String = ""
         Try
             Try
                 cnn.ConnectionString = gstrAdminCnn
@@ -384,7 +383,6 @@ MyExit:
 
         cnn = New SqlConnection
         cmd = New SqlCommand
-        Dim strWhere As String = ""
         Try
             cnn.ConnectionString = gstrAdminCnn
             cnn.Open()
@@ -408,7 +406,6 @@ MyExit:
 
         Try
             mstrError = ""
-            Dim lngCatOID As Integer = 1
             strSQL = " select B.objid as BrandOID, B.Name as Brand, B.ManufacturerOID as MnfrOID, M.code as MnfrCd  " _
                    & " , (select count(I.objid) from seltavo.item I join seltavo.object O3 on (O3.clsid = 2 and O3.objid = I.objid and O3.ObjDeleted=0) where I.BrandOID = B.objid) as Items " _
                    & " from seltavo.Brand B " _

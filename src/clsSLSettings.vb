@@ -340,7 +340,6 @@ Public Class clsSLSettings
         ' used for config file valuse as opposed to registry
 
         Try
-            Dim strTemp As String = ""
 
             mstrMessage = ""
             mstrMessage = "Settings loaded."

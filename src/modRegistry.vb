@@ -25,8 +25,6 @@ Module modRegistry
             Dim strVN As String
             Dim strVD As String
             Dim strDD As String
-            Dim strRK As String
-            Dim objV As Object
 
 
             strVN = pstrVN
@@ -92,8 +90,6 @@ Module modRegistry
             Dim strVN As String
             Dim strVD As String
             Dim strDD As String
-            Dim strRK As String
-            Dim objV As Object
 
 
             strVN = RegistryEncrypt(pstrVN)
@@ -155,10 +151,6 @@ Module modRegistry
 
         Try
 
-            Dim strVN As String
-            Dim strVD As String
-            Dim strRK As String
-            Dim objV As Object
 
             Registry.SetValue(gstrHKEY, pstrVN, pstrVD)
             Return True
@@ -182,8 +174,6 @@ Module modRegistry
 
             Dim strVN As String
             Dim strVD As String
-            Dim strRK As String
-            Dim objV As Object
 
 
             ' Registry value names ignore case, so names whose codes differ only in case refer to

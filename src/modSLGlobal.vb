@@ -188,8 +188,6 @@ Module modSLGlobal
     ''' </summary>
     Public Function PerformPathFileValidation(ByVal pstrPath As String, ByVal pstrPathFile As String, ByRef pstrError As String) As Boolean
 
-        Dim strError As String = ""
-
         Try
             '   if path does not exist, create it
             If System.IO.Directory.Exists(pstrPath) Then
@@ -206,8 +204,7 @@ Module modSLGlobal
             Return True
 
         Catch ex As Exception
-            strError = "PerformPathFileValidation: " & ex.Message
-            pstrError = strError
+            pstrError = "PerformPathFileValidation: " & ex.Message
             Return False
         End Try
 
