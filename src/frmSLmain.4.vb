@@ -79,8 +79,6 @@ Partial Public Class frmSLmain
     ''' </summary>
     Private Function UpdateSpreadsheet() As Boolean
 
-        Dim lngRow As Integer = 0
-
         Try
 
             If Not UpdateTab(1, enumTabs.inteData, mstrTabName(enumTabs.inteData)) Then Throw New Exception(mstrError)
@@ -102,23 +100,9 @@ Partial Public Class frmSLmain
 
         Dim intCtr As Integer
         Dim intCol As Integer = 3
-        Dim intRow As Integer = 1
+        Dim intSheetCol As Integer = 1
         Dim intInvRow As Integer = 3
-        Dim intRowCount As Integer
-
-        Dim strCatID, strClassID As String
-
-        Dim strHistID As String = ""
-        Dim intLastRow As Integer = mintEndRow
-        Dim strPrevScan, strCurScan As String
-        Dim lngHist, lngHistCount As Integer
-        Dim lngItem, lngItemCount As Integer
-
-        strPrevScan = ""
-        strCurScan = ""
-
-        lngHist = 0
-        lngItem = 0
+        Dim intSheetRow As Integer
 
         Try
 
@@ -128,42 +112,41 @@ Partial Public Class frmSLmain
             mclsExcel.WSValue("A1", "DAC Office Quick Display", "StyleH", 10)
 
             ' Add new line item headers data
-            intRow = 1
-            ' WSValueCR gets the column first and the row second here. intRow counts columns from
-            ' 1 and intRowCount holds the sheet row.
-            intRowCount = 4
+            intSheetCol = 1
+            ' WSValueCR gets the column first and the row second; columns count from 1.
+            intSheetRow = 4
             For intCol = 0 To dgImport.ColumnCount - 1
                 ' A header that fails to write is left blank and the rest still go out.
                 Try
-                    mclsExcel.WSValueCR(intRow, intRowCount, dgImport.Columns.Item(intCol).Name, "StyleH", 10)
+                    mclsExcel.WSValueCR(intSheetCol, intSheetRow, dgImport.Columns.Item(intCol).Name, "StyleH", 10)
 
                 Catch ex As Exception
 
                 End Try
-                intRow += 1
+                intSheetCol += 1
             Next
 
-            intRowCount = 5
+            intSheetRow = 5
             For intCtr = 0 To dgImport.RowCount - 1
-                intRow = 1
+                intSheetCol = 1
 
                 For intCol = 0 To dgImport.ColumnCount - 1
                     ' CStr throws on DBNull, so a null grid cell is caught here and left empty in
                     ' the sheet.
                     Try
-                        mclsExcel.WSValueCR(intRow, intRowCount, CStr(dgImport.Rows.Item(intCtr).Cells(intCol).Value))
+                        mclsExcel.WSValueCR(intSheetCol, intSheetRow, CStr(dgImport.Rows.Item(intCtr).Cells(intCol).Value))
                     Catch ex As Exception
 
                     End Try
-                    intRow += 1
+                    intSheetCol += 1
                 Next
-                intRowCount += 1
+                intSheetRow += 1
             Next
-            ' intRowCount is now one past the last data row. Example: 3 grid rows fill rows 5 to
+            ' intSheetRow is now one past the last data row. Example: 3 grid rows fill rows 5 to
             ' 7, so the totals go in row 8 as =sum(F5:F7). With an empty grid the totals land in
             ' row 5 with =sum(F5:F4).
-            intInvRow = intRowCount
-            mclsExcel.WSValue("C" & intRowCount, "Total", "StyleH", 10)
+            intInvRow = intSheetRow
+            mclsExcel.WSValue("C" & intSheetRow, "Total", "StyleH", 10)
 
             ' Totals cover sheet columns F to J only, which are grid columns 5 to 9 counting from
             ' 0. If the grid's column order changes, these sums cover different data.
@@ -178,8 +161,8 @@ Partial Public Class frmSLmain
             mclsExcel.WSFormat("a:b", "0")
             mclsExcel.WSFormat("f:j", "#,##0.00_);[Red](#,##0.00)")
 
-            ' After the loops intRow is the column count plus 1, e.g. 11 for a 10-column grid.
-            mclsExcel.WSColAutofit(1, intRow)
+            ' After the loops intSheetCol is the column count plus 1, e.g. 11 for a 10-column grid.
+            mclsExcel.WSColAutofit(1, intSheetCol)
 
             ' The title in A1 is replaced with the report name after the widths are fitted.
             mclsExcel.WSValue("A1", mstrReportName, "StyleH", 12)
@@ -301,13 +284,9 @@ Partial Public Class frmSLmain
     ''' enabled only when scancode, item, cost and price were all read.
     ''' </summary>
     Private Sub dgNewItems_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgNewItems.CellClick
-        Dim intCol As Integer
         Dim strMessage As String = ""
 
         Try
-
-            intCol = e.ColumnIndex
-            If intCol < 0 Then intCol = 0
 
             ' Header clicks have RowIndex -1 and are ignored.
             If e.RowIndex < 0 Then Exit Sub
@@ -378,7 +357,6 @@ Partial Public Class frmSLmain
     ''' </summary>
     Private Sub btnCreateItem_Click(sender As System.Object, e As System.EventArgs) Handles btnCreateItem.Click
 
-        Dim strMessage As String = ""
         Try
 
             ' An empty class selection converts to 0 and is refused before anything is created.
