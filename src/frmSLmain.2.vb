@@ -170,7 +170,7 @@ Partial Public Class frmSLmain
         '---------------------------------------------------------------------------------
         Try
             Dim varID As Long  'so can display both text and value
-            Dim strNum As Long
+            Dim lngNum As Long
             Dim strName As String
 
             Dim lngColumnIndex As Integer = e.ColumnIndex
@@ -189,7 +189,7 @@ Partial Public Class frmSLmain
             'OID of the user selected row
             ' Dictionary is ObjID, Name
             varID = Me.dgCats.Rows(e.RowIndex).Cells("ObjID").Value
-            strNum = Me.dgCats.Rows(e.RowIndex).Cells("Num").Value
+            lngNum = Me.dgCats.Rows(e.RowIndex).Cells("Num").Value
             strName = Me.dgCats.Rows(e.RowIndex).Cells("Name").Value
 
             ' The existing category object is kept when the same ObjID is clicked again and
@@ -203,7 +203,7 @@ Partial Public Class frmSLmain
                 End If
             End If
 
-            If mobjCategory.SuperficialLoad(varID, strNum, strName) Then
+            If mobjCategory.SuperficialLoad(varID, lngNum, strName) Then
                 LoadClasses()
             Else
                 ' When the category does not load, the class and item grids are emptied so classes
@@ -272,7 +272,7 @@ Partial Public Class frmSLmain
         '---------------------------------------------------------------------------------
         Try
             Dim varID As Long  'so can display both text and value
-            Dim strNum As Long
+            Dim lngNum As Long
             Dim strName As String
 
             Dim lngColumnIndex As Integer = e.ColumnIndex
@@ -287,7 +287,7 @@ Partial Public Class frmSLmain
             'OID of the user selected row
             ' Dictionary is ObjID, Name
             varID = Me.dgClasses.Rows(e.RowIndex).Cells("ObjID").Value
-            strNum = Me.dgClasses.Rows(e.RowIndex).Cells("Num").Value
+            lngNum = Me.dgClasses.Rows(e.RowIndex).Cells("Num").Value
             strName = Me.dgClasses.Rows(e.RowIndex).Cells("Name").Value
 
             If mobjClass Is Nothing Then

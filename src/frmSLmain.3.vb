@@ -158,7 +158,7 @@ Partial Public Class frmSLmain
         End Try
     End Sub
 
-#Region " Tab 2 Inv Snapshot "
+#Region "Inv Snapshot Tab"
 
     Private Function LoadInvSnapshotTab() As Boolean
         Try
@@ -374,7 +374,7 @@ Partial Public Class frmSLmain
         End Try
     End Sub
 
-#Region " Tab 2 Inv Import"
+#Region "Inv Import Tab"
 
     Private Function LoadImportTab() As Boolean
         Try
@@ -465,7 +465,7 @@ Partial Public Class frmSLmain
             Dim pcurLP As Single = 0
             Dim pintRow As Integer
             Dim pintCol As Integer
-            Dim pstrMessage As String = ""
+            Dim pstrHeader As String = ""
             Dim pstrLog As String = ""
 
             ' A new table is made on each import. Its columns are added only when the first
@@ -488,16 +488,16 @@ Partial Public Class frmSLmain
                 If pintRow = 1 Then
                     For pintCol = 1 To 20
                         Try
-                            pstrMessage = mclsExcel.getWSValue(mintSheetID, pintRow.ToString, pintCol.ToString)
+                            pstrHeader = mclsExcel.getWSValue(mintSheetID, pintRow.ToString, pintCol.ToString)
                         Catch ex As Exception
                         End Try
-                        If pstrMessage Is Nothing Then
+                        If pstrHeader Is Nothing Then
                             Exit For
-                        ElseIf pstrMessage.Trim.Length = 0 OrElse pstrMessage = "ItemOID" Then
+                        ElseIf pstrHeader.Trim.Length = 0 OrElse pstrHeader = "ItemOID" Then
                             Exit For
                         Else
                             If pintCol > mintImportColMax Then mintImportColMax = pintCol
-                            Select Case pstrMessage
+                            Select Case pstrHeader
                                 Case "Scancode"
                                     mintScancodeCol = pintCol
                                 Case "ItemNum"
