@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Jobs 5 (manufacturers and brands), 6 (new brand), 7 (assign), 8 (similar items) and 15 (log).
+''' Manufacturers and brands, a new brand, assigning items, similar items and the log.
 ''' </summary>
 Module BrandTests
     Private Function CandyForm() As frmSLmain

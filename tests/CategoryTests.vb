@@ -1,7 +1,7 @@
 Imports System.Drawing
 
 ''' <summary>
-''' Job 3 (categories) and job 4 (edit a category).
+''' Categories and editing a category.
 ''' </summary>
 Module CategoryTests
     Private Sub CheckValidated(ByVal txt As TextBox, ByVal strText As String, ByVal strMessage As String)

@@ -5,8 +5,8 @@ Imports System.Threading
 Imports Excel = Microsoft.Office.Interop.Excel
 
 ''' <summary>
-''' Jobs 11 (import a spreadsheet), 12 (QOH batch), 13 (create items), 14 (cost and price) and
-''' 16 (export), on a spreadsheet the test writes into the Import folder through the Excel stand-in.
+''' Importing a spreadsheet, the QOH batch, creating items, cost and price, and the export, on a
+''' spreadsheet the test writes into the Import folder through the Excel stand-in.
 ''' </summary>
 Module ImportTests
     Private Function ImportForm() As frmSLmain

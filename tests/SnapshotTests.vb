@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 9 (inventory snapshot) and job 10 (create snapshot batches).
+''' The inventory snapshot and creating snapshot batches.
 ''' </summary>
 Module SnapshotTests
     Private Sub ClickLocation(ByVal frm As frmSLmain, ByVal strLoc As String)

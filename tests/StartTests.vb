@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 1 (start) and job 2 (settings).
+''' Start and settings.
 ''' </summary>
 Module StartTests
     Public Sub TestStartOpensAllTabsAndLoadsCategories()
